@@ -1,0 +1,10 @@
+namespace OgcConnector
+{
+    /// <summary>
+    /// Represents a successful response from an OGC server.
+    /// </summary>
+    public abstract class OgcResponse
+    {
+
+    }
+}

@@ -26,13 +26,13 @@ Module transformations
 
     Private Function getMyPath() As String
         Dim assembly = System.Reflection.Assembly.GetExecutingAssembly()
-        ' Cuts the file name after the last backslash and keeps that backslash, e.g.
+        ' Cuts the file name after the last separator and keeps that separator, e.g.
         ' "C:\app\lib.dll" gives "C:\app\".
-        Return assembly.Location.Substring(0, assembly.Location.Length - assembly.Location.Split("\")(assembly.Location.Split("\").GetUpperBound(0)).Length)
+        Return assembly.Location.Substring(0, assembly.Location.Length - assembly.Location.Split(System.IO.Path.DirectorySeparatorChar)(assembly.Location.Split(System.IO.Path.DirectorySeparatorChar).GetUpperBound(0)).Length)
     End Function
 
     Private Function getFileName() As String
-        Return getMyPath() & "srs\srs.xml"
+        Return System.IO.Path.Combine(getMyPath(), "srs", "srs.xml")
     End Function
 
     Private Function getWKT_from_SRID(SRID As Integer) As String
@@ -60,15 +60,15 @@ Module transformations
             If source.StartsWith("HTTP", StringComparison.InvariantCultureIgnoreCase) Then
                 Using client As New System.Net.Http.HttpClient()
                     Dim message As New System.Net.Http.HttpRequestMessage(System.Net.Http.HttpMethod.Get, source)
-                    Dim response As System.Net.Http.HttpResponseMessage = client.Send(message, System.Net.Http.HttpCompletionOption.ResponseHeadersRead)
+                    Dim response As System.Net.Http.HttpResponseMessage = client.SendAsync(message, System.Net.Http.HttpCompletionOption.ResponseHeadersRead).Result
                     ' Follows 301 and 302 replies by requesting the Location header until another
                     ' status arrives.
                     While response.StatusCode = System.Net.HttpStatusCode.Moved Or response.StatusCode = System.Net.HttpStatusCode.Found
                         Dim url As String = response.Headers.Location.ToString
                         message = New System.Net.Http.HttpRequestMessage(System.Net.Http.HttpMethod.Get, url)
-                        response = (client.Send(message)) ' This connects to the new URL.
+                        response = (client.SendAsync(message).Result) ' This connects to the new URL.
                     End While
-                    Using stream As IO.Stream = response.Content.ReadAsStream()
+                    Using stream As System.IO.Stream = response.Content.ReadAsStreamAsync().Result
                         LoadXML = New XPathDocument(stream)
                     End Using
                 End Using

@@ -31,13 +31,13 @@ Module GenericFunctions
             If source.StartsWith("HTTP", StringComparison.InvariantCultureIgnoreCase) Then
                 Using client As New HttpClient
                     Dim message As New HttpRequestMessage(HttpMethod.Get, source)
-                    Dim response = client.Send(message, HttpCompletionOption.ResponseHeadersRead)
+                    Dim response = client.SendAsync(message, HttpCompletionOption.ResponseHeadersRead).Result
                     While response.StatusCode = Net.HttpStatusCode.Moved Or response.StatusCode = Net.HttpStatusCode.Found
                         Dim newRequest As String = response.Headers.Location.ToString()
                         message = New HttpRequestMessage(HttpMethod.Get, newRequest)
-                        response = client.Send(message)
+                        response = client.SendAsync(message).Result
                     End While
-                    Using streamResp = response.Content.ReadAsStream()
+                    Using streamResp = response.Content.ReadAsStreamAsync().Result
                         Return New XPathDocument(streamResp)
                     End Using
                 End Using

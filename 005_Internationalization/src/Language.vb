@@ -15,9 +15,9 @@ Public Class Language
 
     Private Shared Function getFileSource() As String
         Dim myexc As Assembly = Assembly.GetExecutingAssembly
-        ' Cuts the last "\"-separated segment (the file name) off the assembly path, keeping the
-        ' trailing backslash. For example, "C:\app\lib.dll" becomes "C:\app\languages\".
-        Return myexc.Location.Substring(0, myexc.Location.Length - myexc.Location.Split("\", StringSplitOptions.None)(myexc.Location.Split("\", StringSplitOptions.None).GetUpperBound(0)).Length) & "languages\"
+        ' Cuts the last separator-delimited segment (the file name) off the assembly path, keeping the
+        ' trailing separator. For example, "C:\app\lib.dll" becomes "C:\app\languages\".
+        Return myexc.Location.Substring(0, myexc.Location.Length - myexc.Location.Split({IO.Path.DirectorySeparatorChar}, StringSplitOptions.None)(myexc.Location.Split({IO.Path.DirectorySeparatorChar}, StringSplitOptions.None).GetUpperBound(0)).Length) & "languages" & IO.Path.DirectorySeparatorChar
     End Function
 
     Public Shared Function getAvailables() As DataSet
@@ -37,7 +37,7 @@ Public Class Language
             If mynode IsNot Nothing AndAlso mynode.Name = "Language" Then
                 values(0) = mynode.Attributes("code").Value
                 values(1) = mynode.Attributes("friendlyname").Value
-                values(2) = myfiles(i).Split("\", StringSplitOptions.None)(myfiles(i).Split("\", StringSplitOptions.None).GetUpperBound(0))
+                values(2) = myfiles(i).Split({IO.Path.DirectorySeparatorChar}, StringSplitOptions.None)(myfiles(i).Split({IO.Path.DirectorySeparatorChar}, StringSplitOptions.None).GetUpperBound(0))
                 mydt.Rows.Add(values)
             End If
         Next

@@ -15,7 +15,7 @@ Public Class Searches
 
         ' File names are appended straight to this path, so it must end in a separator. For
         ' example, "C:\data" becomes "C:\data\searches.xml".
-        If pSourcePath.EndsWith("\") = False Then pSourcePath += "\"
+        If pSourcePath.EndsWith(IO.Path.DirectorySeparatorChar) = False Then pSourcePath += IO.Path.DirectorySeparatorChar
 
         LoadMain()
     End Sub

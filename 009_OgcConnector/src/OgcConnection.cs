@@ -258,9 +258,9 @@ namespace OgcConnector
             }
             catch (System.Exception ex)
             {
-                // Exceptions that are OgcConnectorException pass through unchanged. Anything else,
-                // including XML errors, is wrapped.
-                if (ex is OgcConnectorException)
+                // Exceptions that are OgcConnectorException or OgcServerException pass through
+                // unchanged. Anything else, including XML errors, is wrapped.
+                if (ex is OgcConnectorException || ex is OgcServerException)
                     throw ex;
                 throw new OgcConnectorException("Could not receive OGC server response", ex);
             }

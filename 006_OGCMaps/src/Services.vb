@@ -30,15 +30,15 @@ Public Class Services
 
 
     ''' <summary>
-    ''' Cuts the file name after the last backslash and keeps the backslash, so "C:\app\lib.dll"
-    ''' gives "C:\app\".
+    ''' Cuts the file name after the last path separator and keeps the separator, so "/app/lib.dll"
+    ''' gives "/app/".
     ''' </summary>
     Private Shared Function getMyPath() As String
-        Return Reflection.Assembly.GetExecutingAssembly.Location.Substring(0, Reflection.Assembly.GetExecutingAssembly.Location.Length - Reflection.Assembly.GetExecutingAssembly.Location.Split("\").Item(Reflection.Assembly.GetExecutingAssembly.Location.Split("\").GetUpperBound(0)).Length)
+        Return Reflection.Assembly.GetExecutingAssembly.Location.Substring(0, Reflection.Assembly.GetExecutingAssembly.Location.Length - Reflection.Assembly.GetExecutingAssembly.Location.Split(IO.Path.DirectorySeparatorChar)(Reflection.Assembly.GetExecutingAssembly.Location.Split(IO.Path.DirectorySeparatorChar).GetUpperBound(0)).Length)
     End Function
 
     Private Shared Function getFileName() As String
-        Return getMyPath() & "services\Services.xml"
+        Return getMyPath() & "services" & IO.Path.DirectorySeparatorChar & "Services.xml"
     End Function
 
     Public Shared ReadOnly Property GetConfigFile As String

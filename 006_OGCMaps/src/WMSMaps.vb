@@ -28,13 +28,13 @@ Public Class WMSMaps
 
 
     Private Function getMyPath() As String
-        Return Assembly.GetExecutingAssembly.Location.Substring(0, Assembly.GetExecutingAssembly.Location.Length - Assembly.GetExecutingAssembly.Location.Split("\").Item(Assembly.GetExecutingAssembly.Location.Split("\").GetUpperBound(0)).Length)
+        Return Assembly.GetExecutingAssembly.Location.Substring(0, Assembly.GetExecutingAssembly.Location.Length - Assembly.GetExecutingAssembly.Location.Split(IO.Path.DirectorySeparatorChar)(Assembly.GetExecutingAssembly.Location.Split(IO.Path.DirectorySeparatorChar).GetUpperBound(0)).Length)
     End Function
 
     Private Function getFileName() As String
         ' The file name depends on the service id, so changing a service id points it at another
         ' map file.
-        Return getMyPath() & "services\Service_" & pService.id & "_Maps.xml"
+        Return getMyPath() & "services" & IO.Path.DirectorySeparatorChar & "Service_" & pService.id & "_Maps.xml"
     End Function
 
     Public Sub Load() Implements OGCMaps.IMaps.Load

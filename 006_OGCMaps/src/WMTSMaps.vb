@@ -23,12 +23,12 @@ Public Class WMTSMaps
 
     Private Function getMyPath() As String
         Dim dllInfo As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
-        Dim path As String = dllInfo.Location.Substring(0, dllInfo.Location.Length - dllInfo.Location.Split("\").GetValue(dllInfo.Location.Split("\").GetUpperBound(0)).ToString.Length)
+        Dim path As String = dllInfo.Location.Substring(0, dllInfo.Location.Length - dllInfo.Location.Split(IO.Path.DirectorySeparatorChar).GetValue(dllInfo.Location.Split(IO.Path.DirectorySeparatorChar).GetUpperBound(0)).ToString.Length)
         Return path
     End Function
 
     Private Function getFileName() As String
-        Return getMyPath() & "services\Service_" & pService.id & "_Maps.xml"
+        Return getMyPath() & "services" & IO.Path.DirectorySeparatorChar & "Service_" & pService.id & "_Maps.xml"
     End Function
 
     Public Sub Load() Implements IMaps.Load

@@ -395,9 +395,9 @@ Public Class WMTSConnections
 
     Private Function getServiceBox(OGCCon As WMTSServiceInfo, LayerName As String, SRS As String) As BoundingBox
 
-        ' The layer is looked up by its name, and its BBOX receives the requested coordinate
-        ' system unchanged.
-        Return OGCCon.connectedLayers(LayerName).BBOX(SRS)
+        ' The layer is looked up by its name, and GetBBox receives the requested coordinate
+        ' system (the tile matrix set) unchanged.
+        Return OGCCon.GetBBox(LayerName, SRS)
 
     End Function
 

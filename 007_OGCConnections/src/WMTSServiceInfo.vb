@@ -91,6 +91,15 @@ Public Class WMTSServiceInfo
     End Function
 
     ''' <summary>
+    ''' The tile sources read from the capabilities: one per layer, tile matrix set and format.
+    ''' </summary>
+    Public ReadOnly Property TileSources As IEnumerable(Of BruTile.ITileSource)
+        Get
+            Return pTileSources
+        End Get
+    End Property
+
+    ''' <summary>
     ''' SERVICEINFO - Returns a System.Collections.Generic.List(Of String) object that
     ''' contains the names of layers in the service.
     ''' </summary>

@@ -1,0 +1,78 @@
+Imports OGCConnections
+
+Public Class ConnectionsTests
+    Private ReadOnly WmtsFile As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "wmts.xml")
+
+    <Fact>
+    Public Sub Reads_Layers_Formats_And_Tile_Matrix_Sets()
+        Dim info As New WMTSServiceInfo(WmtsFile, Nothing)
+        Assert.Equal("1.0.0", info.Version)
+        Assert.Equal({"demo"}, info.GetLayers)
+        Assert.Equal({"image/png", "image/jpeg"}, info.GetLayerFormats("DEMO"))
+        Assert.Equal({"EPSG25830", "GoogleMapsCompatible"}, info.GetLayerTileMatrixes("demo"))
+        Assert.Empty(info.GetLayerFormats("other"))
+    End Sub
+
+    <Fact>
+    Public Sub Box_Of_A_Layer_In_A_Matrix_Set()
+        Dim connections As New WMTSConnections
+        Assert.NotNull(connections.getConnectionByURL(WmtsFile, True, Nothing))
+        Dim box As BoundingBox = connections.getBoundingBoxByURL(WmtsFile, "demo", "EPSG25830", Nothing)
+        Assert.Equal("500000;4700000;560000;4760000", box.toString(";"))
+        box = connections.getBoundingBoxByIndex(0, "demo", "GoogleMapsCompatible")
+        Assert.Equal(-20037508.342789, box.XMin)
+        Assert.Equal(20037508.342789, box.YMax)
+        Assert.Null(connections.getBoundingBoxByIndex(0, "demo", "googlemapscompatible"))
+    End Sub
+
+    <Fact>
+    Public Sub Reads_Service_And_Contact_Fields()
+        Dim info As New WMTSServiceInfo(WmtsFile, Nothing)
+        Assert.Equal("Local tiles", info.Title)
+        Assert.Equal("Tiles of the local WMS", info.Abstract)
+        Assert.Equal("Test maps", info.ContactOrganization)
+        Assert.Equal("Ane Etxeberria", info.ContactPerson)
+        Assert.Equal("pointOfContact", info.ContactPosition)
+        Assert.Equal("maps@example.org", info.ContactElectronicMailAddress)
+        Assert.Equal("+34 945 000 000", info.ContactVoiceTelephone)
+        Assert.Equal("+34 945 000 001", info.ContactFacsimileTelephone)
+        Assert.Equal("Kale Nagusia 1 01001" & vbNewLine & "Gasteiz(Araba)" & vbNewLine & "Spain", info.Address)
+    End Sub
+
+    <Fact>
+    Public Sub Tile_Urls_From_Template_Or_Key_Value_Pairs()
+        Dim sources = New WMTSServiceInfo(WmtsFile, Nothing).TileSources.Where(Function(s) s.Schema.Name = "EPSG25830").ToList
+        Dim png = sources.Single(Function(s) s.Schema.Format = "image/png")
+        Assert.Equal(117.1875, png.Schema.Matrices(1).Resolution, 6)
+        Assert.Equal("http://127.0.0.1:8480/cgi-bin/mapcache/wmts/1.0.0/demo/default/EPSG25830/1/0/1.png", png.GetUrl(1, 1, 0))
+        Assert.Equal("http://127.0.0.1:8480/cgi-bin/mapcache/wmts?SERVICE=WMTS&REQUEST=GetTile&VERSION=1.0.0&LAYER=demo&STYLE=default&TILEMATRIXSET=EPSG25830&TILEMATRIX=1&TILEROW=0&TILECOL=1&FORMAT=image%2Fjpeg",
+                     sources.Single(Function(s) s.Schema.Format = "image/jpeg").GetUrl(1, 1, 0))
+    End Sub
+
+    <Fact>
+    Public Sub Wms_Service_Box_In_Another_Srs()
+        ' The saved capabilities of the local MapServer, served on a free port of this machine.
+        Dim port As Integer
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start() : port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port : probe.Stop()
+        Dim url As String = "http://127.0.0.1:" & port & "/wms?"
+        Using server As New Net.HttpListener
+            server.Prefixes.Add("http://127.0.0.1:" & port & "/")
+            server.Start()
+            Dim body As Byte() = IO.File.ReadAllBytes(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "wms.xml"))
+            server.BeginGetContext(Sub(result)
+                                       Dim context = server.EndGetContext(result)
+                                       context.Response.ContentType = "application/vnd.ogc.wms_xml"
+                                       context.Response.OutputStream.Write(body, 0, body.Length)
+                                       context.Response.Close()
+                                   End Sub, Nothing)
+            Dim connections As New WMSConnections
+            Assert.Equal(1, connections.getConnectionIndexByURL(url, True, Nothing))
+            Dim box As BoundingBox = connections.getBoundingBoxByURL(url.ToUpper, "EPSG:4326", Nothing)
+            Assert.Equal(-3.0, box.XMin, 3)
+            Assert.Equal(42.4523, box.YMin, 3)
+            Assert.Equal(-2.264, box.XMax, 3)
+            Assert.Equal(42.9903, box.YMax, 3)
+        End Using
+    End Sub
+End Class

@@ -82,7 +82,7 @@ Public Class Perfiles
                 Throw ex
             End Try
         Else
-            Throw New ArgumentOutOfRangeException(pLang.getText4Key("TerrainProfile.ERROR.NotEnoughPoints"))
+            Throw New ArgumentOutOfRangeException(Nothing, pLang.getText4Key("TerrainProfile.ERROR.NotEnoughPoints"))
         End If
     End Sub
     Private Function ValidateChain(ByVal sender As Object, ByVal certificate As System.Security.Cryptography.X509Certificates.X509Certificate,

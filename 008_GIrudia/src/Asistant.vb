@@ -106,11 +106,11 @@ Public Class Asistant
     Private CurConn As OgcConnector.OgcConnection = Nothing
 
     Private Sub btnConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConnect.Click
-        Dim Proxy As ProxySettings = Nothing
+        Dim Proxy As OgcConnector.ProxySettings = Nothing
         ' Proxy settings are built only when the global proxy is configured, otherwise Nothing is
         ' passed. Enable comes from the checkbox so a single service can opt out.
         If ConfigLoader.Config.UseProxy Then
-            Proxy = New ProxySettings
+            Proxy = New OgcConnector.ProxySettings
             Proxy.Enable = cbProxy.Checked
             Proxy.Server = ConfigLoader.Config.ProxyServer
             Proxy.Port = ConfigLoader.Config.ProxyPort
@@ -357,6 +357,42 @@ Public Class Asistant
     End Sub
 
     Private Sub Select_Map_Layers(ByVal MapID As Integer)
+    End Sub
+
+    ''' <summary>
+    ''' Adds the map to the connected service's maps and makes it the active map. The Tag fields are
+    ''' read as MapEditor reads them; the four-field Tag of a childless root layer counts as not
+    ''' queryable.
+    ''' </summary>
+    Private Sub btNext2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim SelectedNodes As New List(Of String)
+        GetSelectedNodes(tvLayersTree.Nodes, SelectedNodes)
+        If SelectedNodes.Count = 0 Or tbMapName.Text = "" Then
+            MsgBox(ConfigLoader.Config.Lang.getText4Key("Asistant.ERROR.NoMapInfo"), MsgBoxStyle.Information, ConfigLoader.Config.AppName)
+            Exit Sub
+        End If
+
+        Dim Service As OGCMaps.Service = ConfigLoader.Config.Services.ItemByURL(CurConn.Url)
+        Dim Maps As OGCMaps.WMSMaps = Service.Maps
+        Dim Mode As MapMode = MapMode.TiledMap
+        If rbFull.Checked Then Mode = MapMode.FullMap
+        Dim MapID As Integer = Maps.Add(tbMapName.Text, 0, chkTransparent.Checked, cbImageFormat.SelectedItem.ToString.Split(" ")(0), _
+                                        cbSRS.SelectedItem.ToString.Split("/")(1).Trim, Mode)
+        ' A refused name (already in the service) was reported by Add, and no map has this id.
+        Dim Map As OGCMaps.WMS = Maps.ItemById(MapID)
+        If IsNothing(Map) Then Exit Sub
+        For Each NodeTag As String In SelectedNodes
+            Dim sLayer() As String = NodeTag.Split("|")
+            Map.Layers.Add(sLayer(0), sLayer(2), sLayer(1), sLayer(3), sLayer.Length > 4 AndAlso CBool(sLayer(4)))
+        Next
+        Maps.Save()
+
+        ConfigLoader.Config.ActServiceID = Service.id
+        ConfigLoader.Config.ActMapID = MapID
+        ConfigLoader.Config.Save()
+        OwnerTab.loadMapCombo()
+        DialogResult = Windows.Forms.DialogResult.OK
+        Close()
     End Sub
 
     ''' <summary>

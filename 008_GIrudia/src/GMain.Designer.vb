@@ -406,7 +406,7 @@ Partial Class GMain
         Me.lbTitle.Font = New System.Drawing.Font("Microsoft Sans Serif", 16.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.lbTitle.Location = New System.Drawing.Point(61, 2)
         Me.lbTitle.Name = "lbTitle"
-        Me.lbTitle.Size = New System.Drawing.Size(243, 23)
+        Me.lbTitle.Size = New System.Drawing.Size(243, 28)
         Me.lbTitle.TabIndex = 24
         Me.lbTitle.Text = "G-Irudia"
         Me.lbTitle.TextAlign = System.Drawing.ContentAlignment.MiddleLeft

@@ -220,7 +220,7 @@ Public Class GMain
     End Sub
     Private Sub mnuEdit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuEdit.Click
         ' Only OGC and WMTS services open an editor. Any other type is reported as locked.
-        If ConfigLoader.Config.Services.ItemById(ConfigLoader.Config.ActServiceID).Type = OGCMaps.MapType.OGC Then
+        If ConfigLoader.Config.Services.ItemById(ConfigLoader.Config.ActServiceID).Type = OGCMaps.MapType.WMS Then
             Dim fe As New MapEditor(ConfigLoader.Config.ActServiceID, ConfigLoader.Config.ActMapID)
             AddHandler fe.FormClosed, AddressOf MapChanged
             Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(fe)
@@ -373,13 +373,11 @@ Public Class GMain
             ' parses back to map "12" and service "3". A name containing "|" would split at the
             ' wrong place.
             cbMapas.Items.Add(MapRow.Item("name") & Space(250) & "|" & MapRow.Item("id"))
-            If MapRow.Item("id") = ConfigLoader.Config.ActMapID & "@" & ConfigLoader.Config.ActServiceID Then
-                ' cbMapas is Sorted, so an item's index is not its insertion order. The active
-                ' map's index has to be found by matching the id after "|".
-                For c As Integer = 0 To cbMapas.Items.Count - 1
-                    If cbMapas.Items.Item(c).ToString.Split("|")(1) = MapRow.Item("id") Then cbMapas.SelectedIndex = c
-                Next
-            End If
+        Next
+        ' cbMapas is Sorted, so an item's index is not its insertion order. The active map's
+        ' index has to be found by matching the id after "|", once every item is in place.
+        For c As Integer = 0 To cbMapas.Items.Count - 1
+            If cbMapas.Items.Item(c).ToString.Split("|")(1) = ConfigLoader.Config.ActMapID & "@" & ConfigLoader.Config.ActServiceID Then cbMapas.SelectedIndex = c
         Next
     End Sub
 
@@ -413,7 +411,7 @@ Public Class GMain
     Public Sub GetBG_FullExtent()
         Dim BBox As OGCConnections.BoundingBox = ConfigLoader.Config.getServiceBox
         ' This zooms to the service's bounding box, then requests imagery for that new view.
-        ZoomWindow(BBox.XMin, BBox.YMin, BBox.XMax, BBox.YMax)
+        Zooming.ZoomWindow(BBox.XMin, BBox.YMin, BBox.XMax, BBox.YMax)
         GetBG_ActualExtent()
     End Sub
     Public Sub GetBG_ActualExtent()
@@ -466,8 +464,8 @@ Public Class GMain
         If Not SRS = ConfigLoader.Config.ActSRID.ToString() Or (SRS = "4326" And ConfigLoader.Config.ActSRID.ToString() = "84") Or (SRS = "84" And ConfigLoader.Config.ActSRID.ToString() = "4326") Then
             ' Both corners are transformed to the active SRID so the zoom window is in drawing
             ' units.
-            CS1 = CS1.TransformToCS(ConfigLoader.Config.ActSRID)
-            CS2 = CS2.TransformToCS(ConfigLoader.Config.ActSRID)
+            CS1 = CS1.TransformToCS("EPSG:" & ConfigLoader.Config.ActSRID)
+            CS2 = CS2.TransformToCS("EPSG:" & ConfigLoader.Config.ActSRID)
         End If
 
         AppActivate(Autodesk.AutoCAD.ApplicationServices.Core.Application.MainWindow.Text)

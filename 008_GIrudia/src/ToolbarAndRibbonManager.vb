@@ -47,7 +47,7 @@ Friend Module ToolbarAndRibbonManager
         For idx = 0 To Autodesk.AutoCAD.ApplicationServices.Application.MenuGroups.Count - 1
             ' A match must come after a path separator and can have any extension. IndexOf > 0
             ' means a match at position 0 is ignored.
-            If (Autodesk.AutoCAD.ApplicationServices.Application.MenuGroups.Item(idx).MenuFileName.ToUpper().IndexOf("\G-IRUDIA_3.") > 0) Then
+            If (Autodesk.AutoCAD.ApplicationServices.Application.MenuGroups.Item(idx).MenuFileName.ToUpper().IndexOf(IO.Path.DirectorySeparatorChar & "G-IRUDIA_3.") > 0) Then
                 showLanguageToolBar(Autodesk.AutoCAD.ApplicationServices.Application.MenuGroups.Item(idx))
                 toolbarsVisualized = True
                 Exit For
@@ -57,19 +57,19 @@ Friend Module ToolbarAndRibbonManager
         'If there is no toolbar load it
         If Not toolbarsVisualized And (ConfigLoader.Config.MostrarToolbar) Then
             ' The .mns file is built only once, from the .mnt template. Each "~" becomes the
-            ' install path with forward slashes plus "/Toolbar/"; for example, "C:\App" gives
-            ' "C:/App/Toolbar/". An empty template writes nothing, but the load below is still
+            ' install path with forward slashes plus "/ToolBar/"; for example, "C:\App" gives
+            ' "C:/App/ToolBar/". An empty template writes nothing, but the load below is still
             ' attempted.
-            If Not IO.File.Exists(getMyPath() & "\ToolBar\G-Irudia_3.mns") Then
-                Dim fileStr As String = GetFileContents(getMyPath() & "\ToolBar\G-Irudia_3.mnt")
+            If Not IO.File.Exists(IO.Path.Combine(getMyPath(), "ToolBar", "G-Irudia_3.mns")) Then
+                Dim fileStr As String = GetFileContents(IO.Path.Combine(getMyPath(), "ToolBar", "G-Irudia_3.mnt"))
                 If fileStr <> "" Then
-                    Dim toolbarLocation As String = getMyPath().Replace("\", "/") & "/Toolbar/"
+                    Dim toolbarLocation As String = getMyPath().Replace("\", "/") & "/ToolBar/"
                     fileStr = fileStr.Replace("~", toolbarLocation)
-                    SaveTextToFile(fileStr, getMyPath() & "\ToolBar\G-Irudia_3.mns")
+                    SaveTextToFile(fileStr, IO.Path.Combine(getMyPath(), "ToolBar", "G-Irudia_3.mns"))
                 End If
             End If
 
-            Autodesk.AutoCAD.ApplicationServices.Application.MenuGroups.Load(getMyPath() & "\ToolBar\G-Irudia_3.mns")
+            Autodesk.AutoCAD.ApplicationServices.Application.MenuGroups.Load(IO.Path.Combine(getMyPath(), "ToolBar", "G-Irudia_3.mns"))
             ' Scan the menu groups again so the group just loaded gets its language toolbar shown.
             ' Returning stops the recursion after one retry, so a load that adds no matching group
             ' does not loop.
@@ -98,7 +98,7 @@ Friend Module ToolbarAndRibbonManager
 
         If Not IsNothing(acmenu) Then
             For idx As Integer = 0 To acmenu.Count - 1
-                If (Autodesk.AutoCAD.ApplicationServices.Application.MenuGroups.Item(idx).MenuFileName.ToUpper().IndexOf("\G-IRUDIA_3.") > 0) Then
+                If (Autodesk.AutoCAD.ApplicationServices.Application.MenuGroups.Item(idx).MenuFileName.ToUpper().IndexOf(IO.Path.DirectorySeparatorChar & "G-IRUDIA_3.") > 0) Then
                     Dim grp As Object = acmenu.Item(idx)
 
                     For idx1 = 0 To grp.Toolbars.Count - 1

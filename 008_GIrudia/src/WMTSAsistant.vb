@@ -210,5 +210,29 @@ Public Class WMTSAsistant
         End If
     End Sub
 
+    ''' <summary>
+    ''' Adds the chosen layer, format and tile matrix set as a map of the connected service and
+    ''' makes it the active map.
+    ''' </summary>
+    Private Sub btNext2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If rblLayersList.SelectedIndex < 0 Or tbMapName.Text = "" Then
+            MsgBox(ConfigLoader.Config.Lang.getText4Key("Asistant.ERROR.NoMapInfo"), MsgBoxStyle.Information, ConfigLoader.Config.AppName)
+            Exit Sub
+        End If
+        Dim Service As Service = ConfigLoader.Config.Services.ItemByURL(CurConn.URL)
+        Dim Maps As WMTSMaps = Service.Maps
+        Dim MapID As Integer = Maps.Add(tbMapName.Text, Service, CType(rblLayersList.SelectedValue, DataRowView).Item("layer"), _
+                                        CType(cbImageFormat.SelectedValue, DataRowView).Item("format"), CType(cbSRS.SelectedValue, DataRowView).Item("matrix"))
+        ' A refused name (already in the service) was reported by Add, and no map has this id.
+        If IsNothing(Maps.ItemById(MapID)) Then Exit Sub
+
+        ConfigLoader.Config.ActServiceID = Service.id
+        ConfigLoader.Config.ActMapID = MapID
+        ConfigLoader.Config.Save()
+        OwnerTab.loadMapCombo()
+        Me.DialogResult = Windows.Forms.DialogResult.OK
+        Me.Close()
+    End Sub
+
 #End Region
 End Class

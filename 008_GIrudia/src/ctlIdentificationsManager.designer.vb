@@ -87,7 +87,7 @@ Partial Class ctlIdentificationsManager
         '
         Me.RadioButton3.Appearance = System.Windows.Forms.Appearance.Button
         Me.RadioButton3.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.RadioButton3.ImageKey = "noicon"
+        Me.RadioButton3.ImageIndex = 0
         Me.RadioButton3.ImageList = Me.ilIcons
         Me.RadioButton3.Location = New System.Drawing.Point(205, 34)
         Me.RadioButton3.Name = "RadioButton3"
@@ -102,7 +102,7 @@ Partial Class ctlIdentificationsManager
         '
         Me.RadioButton2.Appearance = System.Windows.Forms.Appearance.Button
         Me.RadioButton2.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.RadioButton2.ImageKey = "noicon"
+        Me.RadioButton2.ImageIndex = 0
         Me.RadioButton2.ImageList = Me.ilIcons
         Me.RadioButton2.Location = New System.Drawing.Point(104, 34)
         Me.RadioButton2.Name = "RadioButton2"
@@ -117,7 +117,7 @@ Partial Class ctlIdentificationsManager
         '
         Me.RadioButton1.Appearance = System.Windows.Forms.Appearance.Button
         Me.RadioButton1.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.RadioButton1.ImageKey = "noicon"
+        Me.RadioButton1.ImageIndex = 0
         Me.RadioButton1.ImageList = Me.ilIcons
         Me.RadioButton1.Location = New System.Drawing.Point(3, 34)
         Me.RadioButton1.Name = "RadioButton1"

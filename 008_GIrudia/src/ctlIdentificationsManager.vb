@@ -12,7 +12,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports OGCMaps
 Imports ConfigLoader
 Imports ConfigLoader.Config
-Imports G_Irudia.G_Irudia.MyCommands
+Imports G_Irudia.MyCommands
 
 Public Class ctlIdentificationsManager
 
@@ -69,7 +69,9 @@ Public Class ctlIdentificationsManager
         ' A missing id, icon, url or layers node throws here. The exception is caught in
         ' LoadConfigFromURL and stops loading the remaining entries.
         newIdent.ID = nav.SelectSingleNode("id").Value
-        newIdent.IconURL = nav.SelectSingleNode("icon").Value
+        ' A relative icon address is read beside the configuration file.
+        Dim iconUri As New Uri(New Uri(Config.IdentificationsConfigURL), nav.SelectSingleNode("icon").Value)
+        newIdent.IconURL = If(iconUri.IsFile, iconUri.LocalPath, iconUri.AbsoluteUri)
         newIdent.URL = nav.SelectSingleNode("url").Value
         newIdent.Layers = nav.SelectSingleNode("layers").Value
         Dim titleIterator As XPathNodeIterator = nav.Select("title/node()")
@@ -112,9 +114,10 @@ Public Class ctlIdentificationsManager
                 Dim iconBmp As Bitmap = LoadBitmap(identInfo.IconURL)
                 identInfo.IconBitmap = iconBmp
                 ilIcons.Images.Add(identInfo.ID, iconBmp)
-                rdoButton.ImageKey = identInfo.ID
+                ' By index: Mono's button painting reads an image list only through ImageIndex.
+                rdoButton.ImageIndex = ilIcons.Images.IndexOfKey(identInfo.ID)
             Catch ex As Exception
-                rdoButton.ImageKey = "noicon"
+                rdoButton.ImageIndex = ilIcons.Images.IndexOfKey("noicon")
             End Try
             Try
                 ' If no caption exists for ActLang, the lookup throws and the ID is shown instead.
@@ -220,9 +223,9 @@ Public Class ctlIdentificationsManager
     End Sub
 
     Private Function GetConnectionByURL(ByVal URL As String) As OgcConnection
-        Dim proxy As ProxySettings = Nothing
+        Dim proxy As OgcConnector.ProxySettings = Nothing
         If Config.UseProxy Then
-            proxy = New ProxySettings
+            proxy = New OgcConnector.ProxySettings
             proxy.Enable = True
             proxy.Server = Config.ProxyServer
             proxy.Port = Config.ProxyPort
@@ -311,7 +314,7 @@ Public Class ctlIdentificationsManager
             gFI.Y_Pix = CInt((exWMSResponse.Box.YMax - LocationY) * (acadWindowSize.Y / (exWMSResponse.Box.YMax - exWMSResponse.Box.YMin)))
 
             ' Empty entries are kept, so "a,,b" yields three layer names.
-            Dim ident_Layers As String() = IdentLayers.Split(",", StringSplitOptions.None)
+            Dim ident_Layers As String() = IdentLayers.Split({","}, StringSplitOptions.None)
             Dim QueryLayers As List(Of String) = New List(Of String)
             For k As Integer = 0 To ident_Layers.Length - 1
                 QueryLayers.Add(ident_Layers(k))

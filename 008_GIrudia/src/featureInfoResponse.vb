@@ -105,7 +105,7 @@ Public Class featureInfoResponse
                     ' N. Layers that return no features get neither a title nor a table, so this
                     ' index is not the pLayers index.
                     ReDim Preserve TList(DSInfo.Tables.Count)
-                    TList(DSInfo.Tables.Count) = DirectCast(Config.ActMap, WMS).Layers.GetTitle4LayerName(pLayers.Item(i))
+                    TList(DSInfo.Tables.Count) = If(TypeOf Config.ActMap Is WMS, DirectCast(Config.ActMap, WMS).Layers.GetTitle4LayerName(pLayers.Item(i)), pLayers.Item(i))
                     ' Columns come from the first feature only. addTableRow fills values by
                     ' position, so every feature must carry the same visible attributes in the
                     ' same order.

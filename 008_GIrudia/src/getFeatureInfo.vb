@@ -50,18 +50,20 @@ Public Class getFeatureInfo
 
         ' The version must have three dot-separated numeric parts, such as 1.3.0. Fewer parts
         ' or a non-numeric part throw here.
-        Dim myVersionTokens() As String = pCOnn.Capabilities.Version.Split(".", StringSplitOptions.None)
+        Dim myVersionTokens() As String = pCOnn.Capabilities.Version.Split({"."}, StringSplitOptions.None)
         MajorVersion = CInt(myVersionTokens(0))
         MinorVersion = CInt(myVersionTokens(1))
         BuildVersion = CInt(myVersionTokens(2))
 
-        ' Versions below 1.3, such as 1.1.1, send srs. Version 1.3 and any major version above
-        ' 1 send crs.
+        ' Versions below 1.3, such as 1.1.1, send srs and x/y. Version 1.3 and any major version
+        ' above 1 send crs and i/j.
+        Dim PixelParams() As String = {"&x=", "&y="}
         If (MajorVersion <= 1) And (MinorVersion < 3) Then
             myURL &= "&srs=" & BBox.SRS
             myURL &= "&bbox=" & BBox.ToString
         Else
             myURL &= "&crs=" & BBox.SRS
+            PixelParams = {"&i=", "&j="}
             ' For these geographic systems under crs, the box is written latitude first. For
             ' example, MinX -3, MinY 43, MaxX -2, MaxY 44 gives 43,-3,44,-2.
             If String.Equals(BBox.SRS, "EPSG:4326", StringComparison.InvariantCultureIgnoreCase) Or String.Equals(BBox.SRS, "EPSG:4269", StringComparison.InvariantCultureIgnoreCase) Or String.Equals(BBox.SRS, "EPSG:4267", StringComparison.InvariantCultureIgnoreCase) Then
@@ -76,9 +78,11 @@ Public Class getFeatureInfo
         ' The same layer list is sent as both layers and query_layers.
         myURL &= "&layers=" & String.Join(",", Query_Layers.ToArray)
         myURL &= "&query_layers=" & String.Join(",", Query_Layers.ToArray)
+        ' STYLES is a required parameter; empty asks for each layer's default style.
+        myURL &= "&styles="
 
-        myURL &= "&x=" & Me.X_Pix
-        myURL &= "&y=" & Me.Y_Pix
+        myURL &= PixelParams(0) & Me.X_Pix
+        myURL &= PixelParams(1) & Me.Y_Pix
         myURL &= "&info_format=" & Me.Info_Format
         myURL &= "&feature_count=" & Me.Feature_Count
         myURL &= "&exceptions=" & Me.Exceptions_Format

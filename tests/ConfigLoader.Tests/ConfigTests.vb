@@ -61,6 +61,6 @@ Public Class ConfigTests
         Config.clearCurrentMapCache()
         Assert.False(IO.Directory.Exists(Config.TempPath & "1_1"))
         Assert.True(IO.Directory.Exists(Config.TempPath & "2_1"))
-        IO.Directory.Delete(Config.TempPath & "2_1")
+        IO.Directory.Delete(Config.TempPath & "2_1", True)
     End Sub
 End Class

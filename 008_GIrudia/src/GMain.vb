@@ -336,13 +336,13 @@ Public Class GMain
                 ' "*" in the help address is replaced by the language code, and the assembly
                 ' version is appended as "giver". The separator is "&" when the address already
                 ' has a query string, otherwise "?".
-                System.Diagnostics.Process.Start(New ProcessStartInfo(ConfigLoader.Config.HelpURL.Replace("*", ConfigLoader.Config.Lang.LanguageCode) & "&giver=" & AssemblyVersion, "") With {.UseShellExecute = True})
+                System.Diagnostics.Process.Start(OpenerStartInfo(ConfigLoader.Config.HelpURL.Replace("*", ConfigLoader.Config.Lang.LanguageCode) & "&giver=" & AssemblyVersion))
             Else
-                System.Diagnostics.Process.Start(New ProcessStartInfo(ConfigLoader.Config.HelpURL.Replace("*", ConfigLoader.Config.Lang.LanguageCode) & "?giver=" & AssemblyVersion, "") With {.UseShellExecute = True})
+                System.Diagnostics.Process.Start(OpenerStartInfo(ConfigLoader.Config.HelpURL.Replace("*", ConfigLoader.Config.Lang.LanguageCode) & "?giver=" & AssemblyVersion))
             End If
         Else
             ' A non-http help address is treated as a path relative to the program folder.
-            System.Diagnostics.Process.Start(New ProcessStartInfo(ConfigLoader.Config.getMyPath & ConfigLoader.Config.HelpURL.Replace("*", ConfigLoader.Config.Lang.LanguageCode), "") With {.UseShellExecute = True})
+            System.Diagnostics.Process.Start(OpenerStartInfo(ConfigLoader.Config.getMyPath & ConfigLoader.Config.HelpURL.Replace("*", ConfigLoader.Config.Lang.LanguageCode)))
         End If
     End Sub
 
@@ -356,9 +356,9 @@ Public Class GMain
             'se hay una web se carga el navegador
             Dim AssemblyVersion As String = Assembly.GetExecutingAssembly.GetName.Version.ToString()
             If ConfigLoader.Config.AboutURL.IndexOf("?") > 0 Then
-                System.Diagnostics.Process.Start(New ProcessStartInfo(ConfigLoader.Config.AboutURL & "&giver=" & AssemblyVersion, "") With {.UseShellExecute = True})
+                System.Diagnostics.Process.Start(OpenerStartInfo(ConfigLoader.Config.AboutURL & "&giver=" & AssemblyVersion))
             Else
-                System.Diagnostics.Process.Start(New ProcessStartInfo(ConfigLoader.Config.AboutURL & "?giver=" & AssemblyVersion, "") With {.UseShellExecute = True})
+                System.Diagnostics.Process.Start(OpenerStartInfo(ConfigLoader.Config.AboutURL & "?giver=" & AssemblyVersion))
             End If
         End If
     End Sub

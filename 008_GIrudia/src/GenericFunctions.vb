@@ -87,4 +87,12 @@ Module GenericFunctions
     Public Function LoadBitmapImage(ByVal source As String) As System.Windows.Media.Imaging.BitmapImage
         Return New System.Windows.Media.Imaging.BitmapImage(New Uri(source))
     End Function
+    ''' <summary>
+    ''' Opens a document or web address with the system's opener: the shell on Windows, xdg-open
+    ''' elsewhere (Mono's shell execute doesn't hand addresses to it).
+    ''' </summary>
+    Public Function OpenerStartInfo(ByVal Address As String) As ProcessStartInfo
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Return New ProcessStartInfo("xdg-open", """" & Address & """")
+        Return New ProcessStartInfo(Address, "") With {.UseShellExecute = True}
+    End Function
 End Module

@@ -178,7 +178,9 @@ Public Class Asistant
     ''' Every entry to this tab rebuilds the tree and both combos, so earlier layer checks and
     ''' format or SRS choices are reset.
     ''' </summary>
-    Private Sub TabPage2_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabPage2.Enter
+    Private Sub TabPage2_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles tcAsistant.SelectedIndexChanged
+        ' On the change of tab: Mono raises a tab page's Enter again on every focus move inside it.
+        If tcAsistant.SelectedTab IsNot TabPage2 Then Exit Sub
         btnConnect_Click(Nothing, Nothing)
         If Not IsNothing(CurConn) Then
             loadLayersTree()

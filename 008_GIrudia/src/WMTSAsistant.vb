@@ -138,7 +138,9 @@ Public Class WMTSAsistant
 
 #Region "Paso 2 del asistente"
 
-    Private Sub TabPage2_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabPage2.Enter
+    Private Sub TabPage2_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles tcAsistant.SelectedIndexChanged
+        ' On the change of tab: Mono raises a tab page's Enter again on every focus move inside it.
+        If tcAsistant.SelectedTab IsNot TabPage2 Then Exit Sub
         btnConnect_Click(Nothing, Nothing)
         If Not (IsNothing(CurConn)) Then
             Call loadLayers()

@@ -55,6 +55,7 @@ Public Class WizardTests
     Private Shared Function AtMapPage(Wizard As Form, Service As Service) As Form
         Config.ActServiceID = Service.id
         Run(Wizard, "Asistant_Load")
+        Find(Of TabControl)(Wizard, "tcAsistant").SelectTab(1)
         Run(Wizard, "TabPage2_Enter")
         Return Wizard
     End Function

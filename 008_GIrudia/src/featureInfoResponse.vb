@@ -81,7 +81,7 @@ Public Class featureInfoResponse
                 If myResponse.ContentType.ToLower <> "text/xml" Then
                     StatusMessage = Config.Lang.getText4Key("FeatureInfo.ERROR.QueryError")
                     WasOK = False
-                    Exit Sub
+                    GoTo Finished
                 End If
 
                 Dim myReader As New StreamReader(myResponse.GetResponseStream)
@@ -96,7 +96,7 @@ Public Class featureInfoResponse
                 If DocXML.ChildNodes(DocXML.ChildNodes.Count - 1).Name.ToLower = "serviceexceptionreport" Then
                     StatusMessage = Config.Lang.getText4Key("FeatureInfo.ERROR.QueryError")
                     WasOK = False
-                    Exit Sub
+                    GoTo Finished
                 End If
 
                 '----Procesamos el documento
@@ -177,12 +177,12 @@ Public Class featureInfoResponse
                     Else
                         StatusMessage = Config.Lang.getText4Key("FeatureInfo.NoResults")
                         WasOK = False
-                        Exit Sub
+                        GoTo Finished
                     End If
                 Else
                     StatusMessage = Config.Lang.getText4Key("FeatureInfo.NoResults")
                     WasOK = False
-                    Exit Sub
+                    GoTo Finished
                 End If
                 ' OutF must follow the rename so that ShowIdentResult and FormClosed refer to the
                 ' file that exists.
@@ -197,6 +197,7 @@ Public Class featureInfoResponse
         End If
 
 
+Finished:
         RaiseEvent IdentFinished(Me)
 
     End Sub

@@ -21,10 +21,11 @@ Public Class IdentifyTests
         Return gFI
     End Function
 
-    Private Function Identify(row As Integer) As featureInfoResponse
+    Private Function Identify(row As Integer, Optional finished As featureInfoResponse.IdentFinishedEventHandler = Nothing) As featureInfoResponse
         If Not Config.IsConfigLoaded Then Config.LoadConfig()
         Dim box As New BoundingBox(510000, 4725000, 530000, 4745000, "EPSG:25830")
         Dim dialog As New featureInfoResponse(Request("1.3.0", box, row), New List(Of String) From {"municipalities", "lakes"}, False)
+        If finished IsNot Nothing Then AddHandler dialog.IdentFinished, finished
         dialog.DoNewIdent()
         Return dialog
     End Function
@@ -62,5 +63,15 @@ Public Class IdentifyTests
         Dim dialog = Identify(75)
         Assert.False(dialog.WasOK)
         Assert.Equal(Config.Lang.getText4Key("FeatureInfo.NoResults"), dialog.StatusMessage)
+    End Sub
+
+    ' A point below the image (row 150 of 100) makes MapServer answer with a service exception report.
+    <Fact>
+    Public Sub Identify_OnServiceException_StillRaisesIdentFinished_WithQueryError()
+        Dim finished As featureInfoResponse = Nothing
+        Dim dialog = Identify(150, Sub(sender) finished = sender)
+        Assert.Same(dialog, finished)
+        Assert.False(finished.WasOK)
+        Assert.Equal(Config.Lang.getText4Key("FeatureInfo.ERROR.QueryError"), finished.StatusMessage)
     End Sub
 End Class

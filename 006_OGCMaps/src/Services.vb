@@ -239,13 +239,10 @@ Public Class Services
         Dim Svc As Service
         For Each Svc In pServices
             If Svc.id = Service.id Then
-                loading = False
                 MsgBox(pLang.getText4Key("services.ERROR.IDExists").Replace("*", Service.id), MsgBoxStyle.ApplicationModal, pAppName)
-                loading = False
                 Return
             ElseIf Svc.URL = Service.URL Then
                 MsgBox(pLang.getText4Key("services.ERROR.URLExists").Replace("*", Service.URL), MsgBoxStyle.ApplicationModal, pAppName)
-                loading = False
                 Return
             End If
         Next

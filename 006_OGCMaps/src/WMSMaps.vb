@@ -97,6 +97,7 @@ Public Class WMSMaps
                 End If
             Else
                 MsgBox("Error loading the file: " & strFilename & " (" & ex.Message & ")" & vbCrLf & vbCrLf & ex.ToString, MsgBoxStyle.ApplicationModal, "Loading Error")
+                loading = False
                 Throw ex
             End If
         End Try
@@ -209,11 +210,9 @@ Public Class WMSMaps
         For Each M In pMaps
             If M.id = Map.id Then
                 MsgBox(pLang.getText4Key("maps.ERROR.IDExists").Replace("*", Map.id), MsgBoxStyle.ApplicationModal, pAppName)
-                loading = False
                 Return
             ElseIf M.Name = Map.Name And M.f = CType(Map, WMS).f Then
                 MsgBox(pLang.getText4Key("maps.ERROR.NameExists").Replace("*", Map.Name), MsgBoxStyle.ApplicationModal, pAppName)
-                loading = False
                 Return
             End If
         Next

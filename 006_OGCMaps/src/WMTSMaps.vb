@@ -68,6 +68,7 @@ Public Class WMTSMaps
                 End If
             Else
                 MsgBox("Error loading the file: " & strFilename & " (" & ex.Message & ")" & vbCrLf & vbCrLf & ex.ToString, , "Loading Error")
+                loading = False
                 Throw (ex)
             End If
         End Try
@@ -164,12 +165,10 @@ Public Class WMTSMaps
         For Each ExistingMap As WMTS In pMaps
             If ExistingMap.id = Map.id Then
                 MsgBox(pLang.getText4Key("maps.ERROR.IDExists").Replace("*", Map.id), , pAppName)
-                loading = False
                 Exit Sub
             End If
             If ExistingMap.Name = Map.Name And ExistingMap.g = DirectCast(Map, WMTS).g Then
                 MsgBox(pLang.getText4Key("maps.ERROR.NameExists").Replace("*", Map.Name), , pAppName)
-                loading = False
                 Exit Sub
             End If
         Next

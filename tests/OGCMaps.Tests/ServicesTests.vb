@@ -94,14 +94,50 @@ Public Class ServicesTests
     Public Sub Duplicate_Id_Or_URL_Is_Refused()
         Dim svcs = Load()
         ' Add shows a message box for each refusal; the timer closes it from inside its modal loop.
+        ClosingBoxes(Sub()
+                         svcs.Add(New Service(2, True, "", Lang, "Test", MapType.WMS) With {.URL = "http://127.0.0.1:8480/x?"})
+                         svcs.Add("Same", "", "http://127.0.0.1:8480/cgi-bin/wms?", "WMS", "1.3.0")
+                     End Sub)
+        Assert.Equal(2, svcs.Count)
+        Assert.Equal(2, Load().Count)
+    End Sub
+
+    ''' <summary>Runs the action while a timer closes the message boxes it shows.</summary>
+    Private Shared Sub ClosingBoxes(Action As Action)
         Using closer As New Timer With {.Interval = 200}
             AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).ToList.ForEach(Sub(f) f.Close())
             closer.Start()
-            svcs.Add(New Service(2, True, "", Lang, "Test", MapType.WMS) With {.URL = "http://127.0.0.1:8480/x?"})
-            svcs.Add("Same", "", "http://127.0.0.1:8480/cgi-bin/wms?", "WMS", "1.3.0")
+            Action()
         End Using
-        Assert.Equal(2, svcs.Count)
-        Assert.Equal(2, Load().Count)
+    End Sub
+
+    <Fact>
+    Public Sub Load_Does_Not_Rewrite_The_Files_After_Refusing_A_Duplicate()
+        Dim file = Path.Combine(Dir, "Services.xml")
+        Dim svcs = <Services>
+                       <Service id="1" useproxy="0"><Name>A</Name><Abstract/><URL>http://127.0.0.1:8480/a?</URL><Type>WMS</Type><Version>1.3.0</Version></Service>
+                       <Service id="1" useproxy="0"><Name>Twin</Name><Abstract/><URL>http://127.0.0.1:8480/twin?</URL><Type>WMS</Type><Version>1.3.0</Version></Service>
+                       <Service id="2" useproxy="0" WebSource=<%= Remote %>><Name>B</Name><Abstract/><URL>http://127.0.0.1:8480/b?</URL><Type>WMS</Type><Version>1.3.0</Version></Service>
+                   </Services>
+        svcs.Save(file)
+        ' Remote maps with a duplicate id come before the local file is read; its map must stay.
+        Dim remoteMaps = MapsFile(7, "Remote")
+        remoteMaps.Add(MapsFile(7, "Twin").Elements, MapsFile(8, "Other").Elements)
+        remoteMaps.Save(Remote)
+        MapsFile(1, "Local").Save(Path.Combine(Dir, "Service_2_Maps.xml"))
+        Dim maps As IMaps = Nothing
+        ClosingBoxes(Sub() maps = Load().ItemById(2).Maps)
+        Assert.Contains("Twin", IO.File.ReadAllText(file))
+        Assert.Equal("Local", maps.ItemById(1).Name)
+    End Sub
+
+    <Fact>
+    Public Sub Maps_Added_After_A_Failed_Load_Are_Saved()
+        Dim service As New Service(5, True, "", Lang, "Test", MapType.WMS)
+        IO.File.WriteAllText(service.Maps.GetConfigFile, "<Maps><Map>")
+        ClosingBoxes(Sub() Assert.ThrowsAny(Of Exception)(Sub() service.Maps.Load()))
+        CType(service.Maps, WMSMaps).Add("Added", 0, False, "image/png", "EPSG:25830", MapMode.TiledMap)
+        Assert.Contains("Added", IO.File.ReadAllText(service.Maps.GetConfigFile))
     End Sub
 
     <Fact>

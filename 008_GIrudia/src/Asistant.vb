@@ -129,6 +129,7 @@ Public Class Asistant
         Try
             CurConn = ConfigLoader.Config.WMSConnections.getConnectionByURL(cbWMS.Text, True, Proxy)
         Catch ex As Exception
+            CurConn = Nothing
             MsgBox(ConfigLoader.Config.Lang.getText4Key("Asistant.ERROR.ConnectionError"), _
                    MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, _
                    ConfigLoader.Config.AppName)
@@ -198,7 +199,8 @@ Public Class Asistant
         Dim MainNode As TreeNode
         If CurConn.Capabilities.Capability.Layer.Layers.Count = 0 Then
             ' A root layer with no children becomes one leaf node with a four-field Tag and no
-            ' Queryable part.
+            ' Queryable part. A root layer without a style gets "default", as a child layer does.
+            If IsNothing(CurConn.Capabilities.Capability.Layer.Style) Then CurConn.Capabilities.Capability.Layer.Style = New Capabilities.Style With {.Name = "default"}
             MainNode = tvLayersTree.Nodes.Add(CurConn.Capabilities.Capability.Layer.Name & "|" & CurConn.Capabilities.Capability.Layer.Style.Name & "|all|all", "Todas las capas", 2)
             If IsNothing(CurConn.Capabilities.Capability.Layer.Style.LegendUrl) Then
                 ' An empty LegendUrl is created because OnlineResource is read for the Tag below.
@@ -312,7 +314,7 @@ Public Class Asistant
 
             End If
         Next
-        cbImageFormat.SelectedIndex = 0
+        If cbImageFormat.Items.Count > 0 Then cbImageFormat.SelectedIndex = 0
     End Sub
 
     Private Sub tvLayersTree_AfterCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvLayersTree.AfterCollapse
@@ -369,7 +371,7 @@ Public Class Asistant
     Private Sub btNext2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim SelectedNodes As New List(Of String)
         GetSelectedNodes(tvLayersTree.Nodes, SelectedNodes)
-        If SelectedNodes.Count = 0 Or tbMapName.Text = "" Then
+        If SelectedNodes.Count = 0 Or tbMapName.Text = "" Or cbImageFormat.SelectedIndex < 0 Then
             MsgBox(ConfigLoader.Config.Lang.getText4Key("Asistant.ERROR.NoMapInfo"), MsgBoxStyle.Information, ConfigLoader.Config.AppName)
             Exit Sub
         End If

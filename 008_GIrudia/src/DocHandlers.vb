@@ -118,13 +118,17 @@ Module DocHandlers
         ' keeps ticking every 500 ms until all are up.
         If GetAsyncKeyState(CInt(ConsoleModifiers.Control)) = 0 AndAlso GetAsyncKeyState(1) = 0 AndAlso GetAsyncKeyState(2) = 0 AndAlso GetAsyncKeyState(5) = 0 AndAlso GetAsyncKeyState(5) = 0 Then
             tmr.Stop()
-            Dim activeMapGetter As MapGettingFunctions = DocHandlers.getActiveDocMapGetter(Nothing, SynchronizationContext.Current)
-            Dim immapgetter As MapGettingFunctions = DocHandlers.getDocMapGetter(Nothing, CType(tmrO, Document), SynchronizationContext.Current)
-            If Not IsNothing(activeMapGetter) AndAlso Not IsNothing(immapgetter) Then
-                If activeMapGetter.Equals(immapgetter) Then
-                    immapgetter.GetBG(True)
+            Try
+                Dim activeMapGetter As MapGettingFunctions = DocHandlers.getActiveDocMapGetter(Nothing, SynchronizationContext.Current)
+                Dim immapgetter As MapGettingFunctions = DocHandlers.getDocMapGetter(Nothing, CType(tmrO, Document), SynchronizationContext.Current)
+                If Not IsNothing(activeMapGetter) AndAlso Not IsNothing(immapgetter) Then
+                    If activeMapGetter.Equals(immapgetter) Then
+                        immapgetter.GetBG(True)
+                    End If
                 End If
-            End If
+            Catch ex As System.Exception
+                Debug.Print(ex.Message)
+            End Try
             ' Clearing tmr lets the next view change build a fresh timer.
             tmr.Dispose()
             tmr = Nothing

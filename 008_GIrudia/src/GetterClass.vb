@@ -87,7 +87,7 @@ Public Class GetterClass
                     DownloadPage(CType(e.UserState, UserState).proxy)
                 Else
                     'SEND EROR
-                    If Not String.IsNullOrEmpty(BackURL) Then URL = BackURL
+                    If Not String.IsNullOrEmpty(BackURL) Then URL = BackURL : BackURL = Nothing
                     ' Resetting the counter lets the same instance start a new download with
                     ' all retries available.
                     Retri = 0
@@ -96,7 +96,7 @@ Public Class GetterClass
                     context.Send(AddressOf ProcExitERROR, e.Error)
                 End If
             Else
-                If Not String.IsNullOrEmpty(BackURL) Then URL = BackURL
+                If Not String.IsNullOrEmpty(BackURL) Then URL = BackURL : BackURL = Nothing
                 Retri = 0
                 context.Send(AddressOf ProcExitOK, CType(e.UserState, UserState).getter)
             End If
@@ -110,7 +110,7 @@ Public Class GetterClass
                 DownloadPage(CType(e.UserState, UserState).proxy)
             Else
                 'SEND EROR
-                If Not String.IsNullOrEmpty(BackURL) Then URL = BackURL
+                If Not String.IsNullOrEmpty(BackURL) Then URL = BackURL : BackURL = Nothing
                 Retri = 0
                 context.Send(AddressOf ProcExitERROR, e.Error)
             End If

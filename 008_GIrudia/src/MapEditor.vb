@@ -85,6 +85,8 @@ Public Class MapEditor
         ' A service whose root layer has no children gets one selectable leaf for the root layer.
         ' Otherwise the root node has children and acts only as a check-all toggle.
         If CurConn.Capabilities.Capability.Layer.Layers.Count = 0 Then
+            ' A root layer without a style gets "default", as a child layer does.
+            If IsNothing(CurConn.Capabilities.Capability.Layer.Style) Then CurConn.Capabilities.Capability.Layer.Style = New OgcConnector.Capabilities.Style With {.Name = "default"}
             Dim curNode As TreeNode = tvLayersTree.Nodes.Add(CurConn.Capabilities.Capability.Layer.Name & "|" & CurConn.Capabilities.Capability.Layer.Style.Name & "|all|all", "Todas las capas", 2)
             If IsNothing(CurConn.Capabilities.Capability.Layer.Style.LegendUrl) Then
                 ' Creating an empty legend avoids a NullReferenceException when OnlineResource is
@@ -220,7 +222,7 @@ Public Class MapEditor
                 Dim ft As String = CurConn.Capabilities.Capability.Request.Operations.Item(OgcConnector.Capabilities.OperationName.GetMap).Formats.Item(cont).Split("/")(1)
                 If ft = "jpeg" OrElse ft = "png" OrElse ft = "gif" Then
                     cbImageFormat.Items.Add((CurConn.Capabilities.Capability.Request.Operations.Item(OgcConnector.Capabilities.OperationName.GetMap).Formats.Item(cont) & " " & Config.Lang.getText4Key("format." & CurConn.Capabilities.Capability.Request.Operations.Item(OgcConnector.Capabilities.OperationName.GetMap).Formats.Item(cont).Split("/")(1))).Trim)
-                    If CType(Config.ActMap, OGCMaps.WMS).ImageFormat = CurConn.Capabilities.Capability.Request.Operations.Item(OgcConnector.Capabilities.OperationName.GetMap).Formats.Item(cont) Then
+                    If CurMap.ImageFormat = CurConn.Capabilities.Capability.Request.Operations.Item(OgcConnector.Capabilities.OperationName.GetMap).Formats.Item(cont) Then
                         cbImageFormat.SelectedIndex = cbImageFormat.Items.Count - 1
                     End If
                 Else
@@ -289,7 +291,7 @@ Public Class MapEditor
 
         GetSelectedNodes(tvLayersTree.Nodes, SelectedNodes)
 
-        If SelectedNodes.Count = 0 Or tbMapName.Text = "" Then
+        If SelectedNodes.Count = 0 Or tbMapName.Text = "" Or cbImageFormat.SelectedIndex < 0 Or cbSRS.SelectedIndex < 0 Then
             MsgBox(Config.Lang.getText4Key("Asistant.ERROR.NoMapInfo"), MsgBoxStyle.Information, Config.AppName)
         Else
             Dim TMS As OGCMaps.Service = Nothing

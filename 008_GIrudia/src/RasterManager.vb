@@ -29,54 +29,59 @@ Public Class RasterManager
 
 
         Dim Doc As Document
-        ' When no document is given, the active document is used.
-        If IsNothing(oDoc) Then
-            Doc = Core.Application.DocumentManager.MdiActiveDocument
-        Else
-            Doc = oDoc
-        End If
-
-        ' The document is locked so it can be written from outside a command context.
-        Dim Mydoc As DocumentLock = Doc.LockDocument()
-        Dim Db As Database = Doc.Database
-        Dim ts As Transaction = Db.TransactionManager.StartTransaction
-        Using ts
-            Dim acBlkTbl As BlockTable
-            Dim acBlkTblRec As BlockTableRecord
-            acBlkTbl = ts.GetObject(Db.BlockTableId, OpenMode.ForRead)
-            acBlkTblRec = ts.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-
-            Dim imageDictId As ObjectId = RasterImageDef.GetImageDictionary(Db)
-            If Not imageDictId.IsNull Then
-
-                Dim imageDict As DBDictionary = TryCast(ts.GetObject(imageDictId, OpenMode.ForWrite), DBDictionary)
-                Dim table As New List(Of Object)()
-                Dim entry As System.Collections.DictionaryEntry
-                For Each entry In imageDict
-                    ' Prefixing ",," makes a key that starts with the app prefix match at index 2,
-                    ' so "> 0" means the prefix occurs anywhere in the key, and -1 means no match.
-                    If (",," & entry.Key).IndexOf(ConfigLoader.Config.AppName & "_") > 0 Then
-                        Dim imageDef As RasterImageDef = TryCast(ts.GetObject(entry.Value, OpenMode.ForWrite), RasterImageDef)
-                        imageDef.Erase()
-                        table.Add(entry.Value)
-                    End If
-                Next
-
-
-                ' Entries are collected first and removed only after the loop, so the dictionary
-                ' is not changed while it is being enumerated.
-                While table.Count > 0
-                    imageDict.Remove(table(0))
-                    table.Remove(table(0))
-                End While
+        Dim Mydoc As DocumentLock = Nothing
+        Try
+            ' When no document is given, the active document is used.
+            If IsNothing(oDoc) Then
+                Doc = Core.Application.DocumentManager.MdiActiveDocument
+            Else
+                Doc = oDoc
             End If
 
-            ts.Commit()
-        End Using
-        Mydoc.Dispose()
-        ts.Dispose()
+            ' The document is locked so it can be written from outside a command context.
+            Mydoc = Doc.LockDocument()
+            Dim Db As Database = Doc.Database
+            Dim ts As Transaction = Db.TransactionManager.StartTransaction
+            Using ts
+                Dim acBlkTbl As BlockTable
+                Dim acBlkTblRec As BlockTableRecord
+                acBlkTbl = ts.GetObject(Db.BlockTableId, OpenMode.ForRead)
+                acBlkTblRec = ts.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
-        Locked = False
+                Dim imageDictId As ObjectId = RasterImageDef.GetImageDictionary(Db)
+                If Not imageDictId.IsNull Then
+
+                    Dim imageDict As DBDictionary = TryCast(ts.GetObject(imageDictId, OpenMode.ForWrite), DBDictionary)
+                    Dim table As New List(Of Object)()
+                    Dim entry As System.Collections.DictionaryEntry
+                    For Each entry In imageDict
+                        ' Prefixing ",," makes a key that starts with the app prefix match at index 2,
+                        ' so "> 0" means the prefix occurs anywhere in the key, and -1 means no match.
+                        If (",," & entry.Key).IndexOf(ConfigLoader.Config.AppName & "_") > 0 Then
+                            Dim imageDef As RasterImageDef = TryCast(ts.GetObject(entry.Value, OpenMode.ForWrite), RasterImageDef)
+                            imageDef.Erase()
+                            table.Add(entry.Value)
+                        End If
+                    Next
+
+
+                    ' Entries are collected first and removed only after the loop, so the dictionary
+                    ' is not changed while it is being enumerated.
+                    While table.Count > 0
+                        imageDict.Remove(table(0))
+                        table.Remove(table(0))
+                    End While
+                End If
+
+                ts.Commit()
+            End Using
+            ts.Dispose()
+        Finally
+            ' A failure still frees the document and the flag, so later calls don't wait forever.
+            If Not IsNothing(Mydoc) Then Mydoc.Dispose()
+            Locked = False
+        End Try
+
         Doc.Editor.UpdateScreen()
     End Sub
 
@@ -253,14 +258,14 @@ Public Class RasterManager
         rDef.Load()
 
         ' Add the image to the raster image dictionary.
-        Dim dictName As String = RasterImageDef.SuggestName(imageDict, imageFilespec)
+        ' The name is suggested with the prefix, so it is unique among the prefixed keys.
+        Dim dictName As String = RasterImageDef.SuggestName(imageDict, ConfigLoader.Config.AppName & "_" & Path.GetFileName(imageFilespec))
 
         If String.IsNullOrEmpty(dictName) Then
-            dictName = Path.GetFileNameWithoutExtension(imageFilespec)
+            dictName = ConfigLoader.Config.AppName & "_" & Path.GetFileNameWithoutExtension(imageFilespec)
         End If
         ' EraseRaster selects entries by this prefix, and RasterExists needs the full prefixed
         ' key. If SuggestName returns nothing, C:\maps\ortho.tif becomes <AppName>_ortho.
-        dictName = ConfigLoader.Config.AppName & "_" & dictName
 
 
 

@@ -137,7 +137,8 @@ Public Class TileMatrix
                     .TileHeight = TileHeight
                     .TileWidth = TileWidth
                     .TileScale = eScale
-                    getTileCoordinates(.TileCol, .TileRow, TileXMin, TileYMin, TileXMax, TileYMax)
+                    ' A tile outside the matrix has no coordinates and is left out.
+                    If getTileCoordinates(.TileCol, .TileRow, TileXMin, TileYMin, TileXMax, TileYMax) <> "" Then Continue For
                     .XMin = TileXMin
                     .YMin = TileYMin
                     .XMax = TileXMax

@@ -286,11 +286,9 @@ Friend Module ToolbarAndRibbonManager
 
     Private Sub IdentificationStart(identInfo As IdentifyInfo) Handles _identControl.IdentificationStart
         ' Execute returns without acting while this flag is True, so clearing every toggle here
-        ' cannot call ActivateInfo through MyCmdHandler. The flag is reset before the matching
-        ' toggle is checked below.
+        ' and checking the matching one below cannot call ActivateInfo through MyCmdHandler.
         aplyingChanges = True
         IdentificationCancelled()
-        aplyingChanges = False
         'AltResult state on
         Dim aSource As RibbonPanelSource = _tab.Panels.ElementAt(1).Source
         For Each item As RibbonItem In aSource.Items
@@ -304,6 +302,7 @@ Friend Module ToolbarAndRibbonManager
                 End If
             Next
         Next
+        aplyingChanges = False
     End Sub
 #End Region
 

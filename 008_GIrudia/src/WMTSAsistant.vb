@@ -103,6 +103,7 @@ Public Class WMTSAsistant
         Try
             CurConn = ConfigLoader.Config.WMTSConnections.getConnectionByURL(cbWMTS.Text, True, prs)
         Catch ex As Exception
+            CurConn = Nothing
             MsgBox(ConfigLoader.Config.Lang.getText4Key("Asistant.ERROR.ConnectionError"), MsgBoxStyle.Exclamation, ConfigLoader.Config.AppName)
             Exit Sub
         End Try

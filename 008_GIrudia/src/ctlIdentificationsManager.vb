@@ -356,6 +356,7 @@ Public Class ctlIdentificationsManager
                 gfIDialog.Dispose()
             End If
             lbIdentifying.Visible = False
+            chkNewWindow.Enabled = True
             pnlAvailableIdentifications.Enabled = True
         End If
     End Sub

@@ -75,10 +75,18 @@ Public Class featureInfoResponse
                 End If
                 ' This sets the protocol for the whole process, not just this request.
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12 Or SecurityProtocolType.Tls11
-                Dim myResponse As HttpWebResponse = myRequest.GetResponse()
+                Dim myResponse As HttpWebResponse
+                Try
+                    myResponse = myRequest.GetResponse()
+                Catch ex As Exception
+                    StatusMessage = Config.Lang.getText4Key("FeatureInfo.ERROR.QueryError")
+                    WasOK = False
+                    GoTo Finished
+                End Try
 
                 '----Si el Content Type no es xml, salimos con error.
-                If myResponse.ContentType.ToLower <> "text/xml" Then
+                If myResponse.ContentType.ToLower.Split(";")(0).Trim <> "text/xml" Then
+                    myResponse.Close()
                     StatusMessage = Config.Lang.getText4Key("FeatureInfo.ERROR.QueryError")
                     WasOK = False
                     GoTo Finished
@@ -91,6 +99,7 @@ Public Class featureInfoResponse
                 DocXML.XmlResolver = Nothing
 
                 DocXML.Load(myReader)
+                myResponse.Close()
 
                 '----Mostramos el error si algo ha ido mal y salimos
                 If DocXML.ChildNodes(DocXML.ChildNodes.Count - 1).Name.ToLower = "serviceexceptionreport" Then
@@ -128,7 +137,7 @@ Public Class featureInfoResponse
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12 Or SecurityProtocolType.Tls11
             Dim myClient As New WebClient
             If Config.UseProxy And pUseProxy Then
-                myClient.Proxy = New WebProxy(Config.ProxyServer & ":" & Config.ProxyPort, True, Config.Services.getProxyBypassList.Split(";"))
+                myClient.Proxy = New WebProxy(Config.ProxyServer & ":" & Config.ProxyPort, True, Config.Services.getProxyBypassList.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries))
                 myClient.Proxy.Credentials = New System.Net.NetworkCredential(Config.ProxyUser, Config.ProxyPwd)
                 myClient.Credentials = New System.Net.NetworkCredential(Config.ProxyUser, Config.ProxyPwd)
             End If
@@ -140,28 +149,29 @@ Public Class featureInfoResponse
                     ' sends one request per layer. "~" marks the layer slot in the URL.
                     Dim FIRequest As HttpWebRequest = WebRequest.Create(New Uri(FIURL.Replace("~", String.Join(",", pLayers.ToArray))))
                     If Config.UseProxy And pUseProxy Then
-                        FIRequest.Proxy = New WebProxy(Config.ProxyServer & ":" & Config.ProxyPort, True, Config.Services.getProxyBypassList.Split(";"))
+                        FIRequest.Proxy = New WebProxy(Config.ProxyServer & ":" & Config.ProxyPort, True, Config.Services.getProxyBypassList.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries))
                         FIRequest.Proxy.Credentials = New System.Net.NetworkCredential(Config.ProxyUser, Config.ProxyPwd)
                     End If
                     Dim FIResponse As WebResponse = FIRequest.GetResponse()
 
                     Dim Stream As Stream = FIResponse.GetResponseStream()
-                    Dim fs As New FileStream(OutF, FileMode.Create)
-                    Dim read As Integer
-                    Dim buffer As Byte() = New Byte(255) {}
-                    read = Stream.Read(buffer, 0, buffer.Length())
-                    Do While (read > 0)
-                        fs.Write(buffer, 0, read)
+                    Using fs As New FileStream(OutF, FileMode.Create)
+                        Dim read As Integer
+                        Dim buffer As Byte() = New Byte(255) {}
                         read = Stream.Read(buffer, 0, buffer.Length())
-                    Loop
-                    fs.Close()
-                    fs.Dispose()
+                        Do While (read > 0)
+                            fs.Write(buffer, 0, read)
+                            read = Stream.Read(buffer, 0, buffer.Length())
+                        Loop
+                    End Using
                     ' For example, "text/html; charset=utf-8" gives "html".
                     OutgoingFileExt = FIResponse.ContentType.Split(";")(0).Split("/")(1)
                     Stream.Close()
                     Stream.Dispose()
                     FIResponse.Close()
                 Catch
+                    ' A part written before a failure is dropped, so the WebClient download below runs.
+                    If File.Exists(OutF) Then File.Delete(OutF)
                 End Try
                 ' The WebClient download runs only when the direct request left no file behind.
                 If Not File.Exists(OutF) Then
@@ -192,8 +202,9 @@ Public Class featureInfoResponse
             Catch ex As Exception
                 StatusMessage = ex.Message
                 WasOK = False
+            Finally
+                myClient.Dispose()
             End Try
-            myClient.Dispose()
         End If
 
 

@@ -1,6 +1,7 @@
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
 Imports ConfigLoader
 Imports G_Irudia
 
@@ -42,6 +43,70 @@ Public Class BackgroundTests
         Dim tiles = m.getTilesForMap(500300, 4759500, 500500, 4759800)
         Assert.Equal({"1,0", "1,1", "1,2", "2,0", "2,1", "2,2"}, tiles.Select(Function(t) t.TileCol & "," & t.TileRow))
         Assert.Equal({500224.0, 4759776, 500448, 4760000}, {tiles(0).XMin, tiles(0).YMin, tiles(0).XMax, tiles(0).YMax})
+    End Sub
+
+    <Fact>
+    Public Sub TileMatrix_LeavesOutTheTilesPastItsEdges()
+        Dim m As New TileMatrix With {.eScale = 3125, .EPSG = "25830", .TopLeftPointX = 500000, .TopLeftPointY = 4760000, .BottomRightPointX = 560000, .BottomRightPointY = 4700000}
+        m.Calculate()
+        Dim tiles = m.getTilesForMap(499500, 4759800, 500100, 4760300)
+        Assert.Equal({"0,0"}, tiles.Select(Function(t) t.TileCol & "," & t.TileRow))
+    End Sub
+
+    ''' <summary>A getter used again reports the address of its own download, not the one before.</summary>
+    <Fact>
+    Public Sub Getter_ReusedForAnotherAddressThatGivesNoImage_KeepsThatAddress()
+        Dim Getter As New GetterClass(New SynchronizationContext)
+        Dim Errors As Integer = 0
+        AddHandler Getter.FileGotError, Sub(Code, File) Errors += 1
+        For Each Address In {"http://127.0.0.1:8480/cgi-bin/wms?SERVICE=WMS&REQUEST=GetMap&LAYERS=none", "http://127.0.0.1:8480/cgi-bin/wms?SERVICE=WMS&REQUEST=GetMap&LAYERS=other"}
+            Dim Before = Errors
+            Getter.URL = Address
+            Getter.SaveFile = IO.Path.GetTempFileName
+            Getter.DownloadPage(Nothing)
+            Dim Limit = DateTime.Now.AddSeconds(30)
+            While Errors = Before AndAlso DateTime.Now < Limit
+                Thread.Sleep(10)
+            End While
+            Assert.Equal(Address, Getter.URL)
+        Next
+    End Sub
+
+    Private Shared Function DrawingPicture() As String
+        Dim File As String = IO.Path.Combine(IO.Path.GetTempPath, "picture_" & Guid.NewGuid.ToString("N") & ".png")
+        Using Picture As New Drawing.Bitmap(2, 2)
+            Picture.Save(File, Drawing.Imaging.ImageFormat.Png)
+        End Using
+        Return File
+    End Function
+
+    <Fact>
+    Public Sub InsertRaster_TheSameFileTwice_KeepsBothImages()
+        If Not Config.IsConfigLoaded Then Config.LoadConfig()
+        Dim doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Dim File = DrawingPicture()
+        Try
+            RasterManager.InsertRaster(File, False, New Point3d(0, 0, 0), New Point3d(1, 1, 0), doc)
+            RasterManager.InsertRaster(File, False, New Point3d(1, 0, 0), New Point3d(2, 1, 0), doc)
+            Assert.Equal(2, DrawingImages(doc.Database).Count)
+        Finally
+            RasterManager.EraseRaster(doc)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EraseRaster_ThatFails_LeavesTheNextCallFree()
+        If Not Config.IsConfigLoaded Then Config.LoadConfig()
+        Dim doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Dim Key As String = Config.AppName & "_no_image"
+        Dim Dict As DBDictionary
+        Using tr = doc.Database.TransactionManager.StartTransaction
+            Dict = CType(tr.GetObject(RasterImageDef.CreateImageDictionary(doc.Database), OpenMode.ForWrite), DBDictionary)
+            Dict.SetAt(Key, New DBDictionary)
+        End Using
+        Assert.ThrowsAny(Of Exception)(Sub() RasterManager.EraseRaster(doc))
+        Dict.Remove(Key)
+        Assert.False(RasterManager.Locked)
     End Sub
 
     <Theory>

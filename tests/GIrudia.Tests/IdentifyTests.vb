@@ -7,8 +7,8 @@ Imports OgcConnector
 ' Against the local MapServer (stubs/services/start.sh). At 200 m a pixel over 510000,4725000-530000,4745000,
 ' column 50 row 15 is 520000,4742000 (North and Lake One); row 75 is 520000,4730000 (no feature).
 Public Class IdentifyTests
-    Private Function Request(version As String, box As BoundingBox, row As Integer) As getFeatureInfo
-        Dim gFI As New getFeatureInfo(New OgcConnection("http://127.0.0.1:8480/cgi-bin/wms?version=" & version))
+    Private Function Request(version As String, box As BoundingBox, row As Integer, Optional url As String = "http://127.0.0.1:8480/cgi-bin/wms?") As getFeatureInfo
+        Dim gFI As New getFeatureInfo(New OgcConnection(url & "version=" & version))
         gFI.BBox = box
         gFI.Width = 100
         gFI.Height = 100
@@ -21,10 +21,10 @@ Public Class IdentifyTests
         Return gFI
     End Function
 
-    Private Function Identify(row As Integer, Optional finished As featureInfoResponse.IdentFinishedEventHandler = Nothing) As featureInfoResponse
+    Private Function Identify(row As Integer, Optional finished As featureInfoResponse.IdentFinishedEventHandler = Nothing, Optional url As String = "http://127.0.0.1:8480/cgi-bin/wms?") As featureInfoResponse
         If Not Config.IsConfigLoaded Then Config.LoadConfig()
         Dim box As New BoundingBox(510000, 4725000, 530000, 4745000, "EPSG:25830")
-        Dim dialog As New featureInfoResponse(Request("1.3.0", box, row), New List(Of String) From {"municipalities", "lakes"}, False)
+        Dim dialog As New featureInfoResponse(Request("1.3.0", box, row, url), New List(Of String) From {"municipalities", "lakes"}, False)
         If finished IsNot Nothing Then AddHandler dialog.IdentFinished, finished
         dialog.DoNewIdent()
         Return dialog
@@ -70,6 +70,35 @@ Public Class IdentifyTests
     Public Sub Identify_OnServiceException_StillRaisesIdentFinished_WithQueryError()
         Dim finished As featureInfoResponse = Nothing
         Dim dialog = Identify(150, Sub(sender) finished = sender)
+        Assert.Same(dialog, finished)
+        Assert.False(finished.WasOK)
+        Assert.Equal(Config.Lang.getText4Key("FeatureInfo.ERROR.QueryError"), finished.StatusMessage)
+    End Sub
+
+    ''' <summary>A server with the local WMS's capabilities that answers feature info with Body.</summary>
+    Private Shared Function Server(ContentType As String, Body As String) As FixedAnswerServer
+        Dim Capabilities = New Net.WebClient().DownloadString("http://127.0.0.1:8480/cgi-bin/wms?SERVICE=WMS&REQUEST=GetCapabilities&VERSION=1.3.0")
+        Return New FixedAnswerServer(ContentType, Body, Capabilities)
+    End Function
+
+    <Fact>
+    Public Sub Identify_TakesXmlWhoseContentTypeNamesItsCharset()
+        Using Answer = Server("text/xml; charset=UTF-8", "<FeatureInfoResponse><FIELDS name=""North"" code=""1""/></FeatureInfoResponse>")
+            Assert.True(Identify(15, url:=Answer.Url & "?").WasOK)
+        End Using
+    End Sub
+
+    ' The server is closed once the connection has read its capabilities, so the query finds no one.
+    <Fact>
+    Public Sub Identify_OnNetworkFailure_RaisesIdentFinished_WithQueryError()
+        Dim finished As featureInfoResponse = Nothing
+        Dim dialog As featureInfoResponse
+        Using Answer = Server("text/xml", "")
+            Dim box As New BoundingBox(510000, 4725000, 530000, 4745000, "EPSG:25830")
+            dialog = New featureInfoResponse(Request("1.3.0", box, 15, Answer.Url & "?"), New List(Of String) From {"municipalities"}, False)
+        End Using
+        AddHandler dialog.IdentFinished, Sub(sender) finished = sender
+        dialog.DoNewIdent()
         Assert.Same(dialog, finished)
         Assert.False(finished.WasOK)
         Assert.Equal(Config.Lang.getText4Key("FeatureInfo.ERROR.QueryError"), finished.StatusMessage)

@@ -107,6 +107,44 @@ Public Class WizardTests
     End Sub
 
     <Fact>
+    Public Sub WmsEditorPreselectsTheFormatOfTheEditedMap()
+        Dim Wms = FirstOf(MapType.WMS)
+        Config.ActServiceID = Wms.id
+        Config.ActMapID = 1
+        Dim Maps As WMSMaps = Wms.Maps
+        Dim Editor As New MapEditor(Wms.id, Maps.Add("Jpeg", 0, False, "image/jpeg", "EPSG:25830", MapMode.TiledMap))
+        Assert.StartsWith("image/jpeg", Find(Of ComboBox)(Editor, "cbImageFormat").SelectedItem.ToString)
+    End Sub
+
+    ''' <summary>A WMS whose one layer has no children and no style, and whose one map format is TIFF.</summary>
+    Private Const SingleLayerCapabilities As String = "<WMT_MS_Capabilities version=""1.1.1"" xmlns:xlink=""http://www.w3.org/1999/xlink""><Service><Name>OGC:WMS</Name><Title>Single</Title></Service>" &
+        "<Capability><Request><GetMap><Format>image/tiff</Format><DCPType><HTTP><Get><OnlineResource xlink:href=""http://127.0.0.1/""/></Get></HTTP></DCPType></GetMap></Request>" &
+        "<Layer><Name>single</Name><Title>Single</Title><SRS>EPSG:25830</SRS><BoundingBox SRS=""EPSG:25830"" minx=""500000"" miny=""4700000"" maxx=""560000"" maxy=""4760000""/></Layer></Capability></WMT_MS_Capabilities>"
+
+    <Fact>
+    Public Sub WmsWizardAndEditorTakeALayerWithoutStyle_AndRefuseAMapWithoutFormat()
+        Using Server As New FixedAnswerServer("text/xml", SingleLayerCapabilities)
+            Dim Lone = Config.Services.ItemById(Config.Services.Add("Single", "", Server.Url & "?", "WMS", "1.1.1"))
+            Dim Wizard = AtMapPage(New Asistant With {.OwnerTab = Palette}, Lone)
+            Dim Tree = Find(Of TreeView)(Wizard, "tvLayersTree")
+            Assert.StartsWith("single|default|Single|", Tree.Nodes(0).Tag.ToString)
+            Assert.Equal(0, Find(Of ComboBox)(Wizard, "cbImageFormat").Items.Count)
+            Tree.Nodes(0).Checked = True
+            Find(Of TextBox)(Wizard, "tbMapName").Text = "Tiff"
+            WithMessages(Sub() Run(Wizard, "btNext2_Click"))
+            Assert.Equal(DialogResult.None, Wizard.DialogResult)
+
+            Dim Maps As WMSMaps = Lone.Maps
+            Dim Editor As New MapEditor(Lone.id, Maps.Add("Tiff", 0, False, "image/tiff", "EPSG:25830", MapMode.TiledMap))
+            Find(Of TreeView)(Editor, "tvLayersTree").Nodes(0).Checked = True
+            MessageShown = False
+            WithMessages(Sub() Run(Editor, "btNext2_Click"))
+            Assert.True(MessageShown)
+            Assert.Equal(DialogResult.None, Editor.DialogResult)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WmtsWizardSavesTheChosenLayerAndMatrixSetAsTheActiveMap()
         Dim Wmts = FirstOf(MapType.WMTS)
         Dim Wizard = AtMapPage(New WMTSAsistant With {.OwnerTab = Palette}, Wmts)

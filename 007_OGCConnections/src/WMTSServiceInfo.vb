@@ -16,11 +16,11 @@ Public Class WMTSServiceInfo
         If URL.StartsWith("http", StringComparison.InvariantCultureIgnoreCase) Then
             Dim wr = Net.WebRequest.Create(URL)
             Dim response As Net.HttpWebResponse = Nothing
-            ' The first request is sent exactly as given. Any exception is swallowed so the retry
-            ' below can add the GetCapabilities parameters.
+            ' The first request is sent exactly as given. Its exception is swallowed so the retry
+            ' below can add the GetCapabilities parameters, unless the address already has them.
             Try
                 response = wr.GetResponse
-            Catch ex As Exception
+            Catch ex As Exception When URL.IndexOf("request=getcapabilities", StringComparison.InvariantCultureIgnoreCase) < 0
             End Try
             ' The retry happens only when the first request produced no response and the address
             ' does not already contain request=getcapabilities.

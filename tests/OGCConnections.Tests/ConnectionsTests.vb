@@ -75,4 +75,11 @@ Public Class ConnectionsTests
             Assert.Equal(42.9903, box.YMax, 3)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Failed_GetCapabilities_Address_Reports_The_Server_Error()
+        ' The address already asks for the capabilities, so there is no retry: the 404 itself comes out.
+        Dim url As String = "http://127.0.0.1:8480/cgi-bin/nothere?service=wmts&request=GetCapabilities"
+        Assert.Contains("404", Assert.Throws(Of Net.WebException)(Function() New WMTSServiceInfo(url, Nothing)).Message)
+    End Sub
 End Class

@@ -247,6 +247,11 @@ Public Class WMSConnections
 
         End If
 
+        ' Failing all of those codes, the top layer's geographic box is taken and reprojected below.
+        If IsNothing(Box) Then
+            Box = OGCCon.Capabilities.Capability.Layer.LatLonBoundingBox
+        End If
+
         Dim boxSRS As Integer
 
         ' Here the second colon-separated part is taken, e.g. "EPSG:4326" gives 4326; a code

@@ -76,17 +76,21 @@ Public Class WMTSServiceInfo
 
       ' The literal 256 must stay equal to c_bufSize, because the buffer holds exactly that many
       ' bytes.
-      Dim readSize As Integer = inputStream.Read(data, 0, 256)
-      Do While readSize > 0
-        censored.Write(data, 0, readSize)
-        readSize = inputStream.Read(data, 0, c_bufSize)
-      Loop
+      Try
+        Dim readSize As Integer = inputStream.Read(data, 0, 256)
+        Do While readSize > 0
+          censored.Write(data, 0, readSize)
+          readSize = inputStream.Read(data, 0, c_bufSize)
+        Loop
+      Finally
+        ' Closed even when a read fails; closing a response's stream also releases the response.
+        inputStream.Close()
+        inputStream.Dispose()
+      End Try
 
       ' The stream is rewound so readers start at the first byte rather than at the end left by
       ' the writes.
       censored.Position = 0
-      inputStream.Close()
-      inputStream.Dispose()
       Return CType(censored, IO.Stream)
     End Function
 

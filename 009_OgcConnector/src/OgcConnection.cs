@@ -280,9 +280,9 @@ namespace OgcConnector
             if (request.OperationName == OperationName.GetCapabilities && _capabilities == null)
                 return Send(this._url, request.ToUrlEncodedString(), false, false);
 
-            Operation operation = this._capabilities.Capability.Request.Operations[request.OperationName];
             if (!_capabilities.Capability.Request.Operations.ContainsKey(request.OperationName))
                 throw new OgcConnectorException(string.Format("The OGC server does not support the {0} operation.", request.OperationName));
+            Operation operation = this._capabilities.Capability.Request.Operations[request.OperationName];
 
             // The POST endpoint is preferred when the server lists one. With asPost false, the
             // query is still sent to that endpoint, but as a GET with a query string.
@@ -303,9 +303,9 @@ namespace OgcConnector
             if (request.OperationName == OperationName.GetCapabilities && _capabilities == null)
                 return Send(this._url, request.ToUrlEncodedString(), false, false);
 
-            Operation operation = this._capabilities.Capability.Request.Operations[request.OperationName];
             if (!_capabilities.Capability.Request.Operations.ContainsKey(request.OperationName))
                 throw new OgcConnectorException(string.Format("The OGC server does not support the {0} operation.", request.OperationName));
+            Operation operation = this._capabilities.Capability.Request.Operations[request.OperationName];
 
             // Unlike the overload above, this one always POSTs when the server lists a POST
             // endpoint, and uses GET otherwise.

@@ -67,4 +67,12 @@ Public Class OgcConnectionTests
         Dim png As Byte() = conn.GetMap(request)
         Assert.Equal({137, 80, 78, 71}, png.Take(4).Select(Function(b) CInt(b)))
     End Sub
+
+    <Fact>
+    Public Sub Unlisted_Operation_Raises_The_Connector_Exception()
+        ' wms111.xml lists GetMap only, so a GetCapabilities request is refused before it is sent.
+        Dim conn As OgcConnection = Connect("wms111.xml")
+        Assert.Throws(Of OgcConnectorException)(Function() conn.Send(New OgcCapabilitiesRequest(ServiceType.WMS)))
+        Assert.Throws(Of OgcConnectorException)(Function() conn.Send(New OgcCapabilitiesRequest(ServiceType.WMS), True))
+    End Sub
 End Class

@@ -19,10 +19,12 @@ Public Class Perfiles
         If Not String.IsNullOrEmpty(ServiceURL) AndAlso Uri.IsWellFormedUriString(ServiceURL, UriKind.Absolute) Then
             pServiceURL = ServiceURL
 
-            ' A "?" is appended only when the URL has none, so the query parameters can be
-            ' appended straight after it.
+            ' A "?" is appended when the URL has none, and a "&" when its query does not already
+            ' end in one, so the query parameters can be appended straight after it.
             If pServiceURL.IndexOf("?") <= 0 Then
                 pServiceURL += "?"
+            ElseIf Not pServiceURL.EndsWith("?") AndAlso Not pServiceURL.EndsWith("&") Then
+                pServiceURL += "&"
             End If
         Else
             Throw New InvalidOperationException("Invalid or empty service URL")

@@ -102,9 +102,9 @@ Public Class Perfiles
         End If
 
         Dim perfil As New List(Of DataPoint)
-        ' The service must return at least two profile points. Otherwise its warning text becomes
-        ' the exception message.
-        If serviceResponse.elevationProfile IsNot Nothing AndAlso serviceResponse.elevationProfile.Count > 1 Then
+        ' The service must return at least two profile points. Otherwise its warning text, or the
+        ' load error when it sends none (or an empty body), becomes the exception message.
+        If serviceResponse?.elevationProfile IsNot Nothing AndAlso serviceResponse.elevationProfile.Count > 1 Then
             Dim distancia As Double
             Dim altura As Double
             For Each profile In serviceResponse.elevationProfile
@@ -126,7 +126,7 @@ Public Class Perfiles
             ' The event is raised only after the chart data has been set on the form.
             RaiseEvent ProfileFinished(formulario)
         Else
-            Throw New InvalidCastException(serviceResponse.info.messages.warning)
+            Throw New InvalidCastException(If(serviceResponse?.info?.messages?.warning, pLang.getText4Key("TerrainProfile.ERROR.LoadError")))
         End If
 
     End Sub

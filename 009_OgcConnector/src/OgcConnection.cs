@@ -264,6 +264,10 @@ namespace OgcConnector
                     throw ex;
                 throw new OgcConnectorException("Could not receive OGC server response", ex);
             }
+            finally
+            {
+                webResponse.Close();
+            }
             return ogcResponse;
         }
 

@@ -1,5 +1,6 @@
 Imports System.Configuration
 Imports System.IO
+Imports System.Net
 Imports OgcConnector
 Imports OgcConnector.Capabilities
 Imports OgcConnector.Exceptions
@@ -74,5 +75,15 @@ Public Class OgcConnectionTests
         Dim conn As OgcConnection = Connect("wms111.xml")
         Assert.Throws(Of OgcConnectorException)(Function() conn.Send(New OgcCapabilitiesRequest(ServiceType.WMS)))
         Assert.Throws(Of OgcConnectorException)(Function() conn.Send(New OgcCapabilitiesRequest(ServiceType.WMS), True))
+    End Sub
+
+    <Fact>
+    Public Sub Exception_Report_Closes_The_Response()
+        ' A failed request's answer is released too, or its connection stays taken.
+        Dim conn As OgcConnection = Connect("wms111.xml")
+        Dim answer As WebResponse = WebRequest.Create(New Uri(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "exception.xml"))).GetResponse()
+        Dim body As Stream = answer.GetResponseStream()
+        Assert.Throws(Of OgcServerException)(Function() conn.Receive(answer))
+        Assert.False(body.CanRead)
     End Sub
 End Class

@@ -293,7 +293,8 @@ namespace OgcConnector
         /// <param name="height">The denominator of the aspect ratio.</param>
         public void Reaspect(double width, double height)
         {
-            if (width <= 0 && height <= 0)
+            // Written so that NaN, the size of an unset box, fails as well.
+            if (!(width > 0 && height > 0))
                 throw new ArgumentException("The width and height arguments must be greater than zero.");
 
             Reaspect(width / height);

@@ -76,8 +76,10 @@ Public Class Perfiles
                 System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
 
 
-                Dim client As New System.Net.WebClient()
-                Dim json_response As String = client.DownloadString(URL)
+                Dim json_response As String
+                Using client As New System.Net.WebClient()
+                    json_response = client.DownloadString(URL)
+                End Using
                 Dim serviceResponse As Perfil_JSON = JsonConvert.DeserializeObject(Of Perfil_JSON)(json_response)
                 ReadResponse(ListaPuntos, serviceResponse)
             Catch ex As Exception

@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using OgcConnector.Exceptions;
 using OgcConnector;
 
@@ -155,10 +156,10 @@ namespace OgcConnector
             try
             {
                 string[] parts = s.Split(',');
-                MinX = Convert.ToDouble(parts[0].Trim());
-                MinY = Convert.ToDouble(parts[1].Trim());
-                MaxX = Convert.ToDouble(parts[2].Trim());
-                MaxY = Convert.ToDouble(parts[3].Trim());
+                MinX = Convert.ToDouble(parts[0].Trim(), CultureInfo.InvariantCulture);
+                MinY = Convert.ToDouble(parts[1].Trim(), CultureInfo.InvariantCulture);
+                MaxX = Convert.ToDouble(parts[2].Trim(), CultureInfo.InvariantCulture);
+                MaxY = Convert.ToDouble(parts[3].Trim(), CultureInfo.InvariantCulture);
             }
             catch
             {

@@ -49,16 +49,19 @@ Module GenericFunctions
 
                 If url.StartsWith("http", StringComparison.InvariantCultureIgnoreCase) Then
                     Dim xmlreq As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(url)
-                    xmlreq.Timeout = 60000 : Dim xmlresp = xmlreq.GetResponse() : Dim xmlhttpResp As System.Net.HttpWebResponse = TryCast(xmlresp, System.Net.HttpWebResponse)
-                    ' Only a content type containing "/xml" is parsed. Otherwise an empty
-                    ' document is cached and returned, and later queries find no nodes.
-                    If xmlhttpResp.ContentType.Contains("/xml") = True Then
-                        Using s = xmlhttpResp.GetResponseStream
-                            Dim XmlTextReader As New XmlTextReader(s)
-                            XmlTextReader.XmlResolver = Nothing
-                            xmlDoc.Load(XmlTextReader)
-                        End Using
-                    End If
+                    xmlreq.Timeout = 60000
+                    Using xmlresp = xmlreq.GetResponse()
+                        Dim xmlhttpResp As System.Net.HttpWebResponse = TryCast(xmlresp, System.Net.HttpWebResponse)
+                        ' Only a content type containing "/xml" is parsed. Otherwise an empty
+                        ' document is cached and returned, and later queries find no nodes.
+                        If xmlhttpResp.ContentType.Contains("/xml") = True Then
+                            Using s = xmlhttpResp.GetResponseStream
+                                Dim XmlTextReader As New XmlTextReader(s)
+                                XmlTextReader.XmlResolver = Nothing
+                                xmlDoc.Load(XmlTextReader)
+                            End Using
+                        End If
+                    End Using
                 Else
                     xmlDoc.Load(url)
                 End If

@@ -76,9 +76,10 @@ Module transformations
                 LoadXML = New XPathDocument(source)
             End If
         Catch ex As Exception
-            ' Any failure shows a modal message box and yields Nothing instead of throwing.
+            ' Any failure shows a modal message box and is then thrown on, since every caller reads
+            ' the document at once.
             MsgBox("ERROR", MsgBoxStyle.ApplicationModal)
-            LoadXML = Nothing
+            Throw
         End Try
     End Function
 

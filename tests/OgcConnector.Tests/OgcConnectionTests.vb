@@ -86,4 +86,11 @@ Public Class OgcConnectionTests
         Assert.Throws(Of OgcServerException)(Function() conn.Receive(answer))
         Assert.False(body.CanRead)
     End Sub
+
+    <Fact>
+    Public Sub Layer_Title_Is_Not_Taken_From_Its_Attribution()
+        Dim zones As Layer = Connect("wms130.xml").Capabilities.Capability.Layer.Layers(0).Layers(0)
+        Assert.Equal("zones", zones.Name)
+        Assert.Equal("Zones", zones.Title)
+    End Sub
 End Class

@@ -115,9 +115,8 @@ namespace OgcConnector.Capabilities
                     {
                         if (reader.NodeType == XmlNodeType.Element)
                         {
-                            // Unrecognised elements are not skipped as a whole: the loop steps
-                            // into their children, so a Name or Title nested inside one is read as
-                            // the layer's own.
+                            // Unrecognised elements are skipped as a whole, so a Name or Title
+                            // nested inside one, e.g. Attribution, is not read as the layer's own.
                             switch (reader.Name)
                             {
                                 case "Abstract":
@@ -199,6 +198,11 @@ namespace OgcConnector.Capabilities
                                     layer.Style = OgcConnector.Capabilities.Style.ReadFrom(reader);
                                     break;
 
+                                // Skip leaves the reader on the node after the element, so the
+                                // loop's check comes before any further Read.
+                                default:
+                                    reader.Skip();
+                                    continue;
                             }
                         }
 

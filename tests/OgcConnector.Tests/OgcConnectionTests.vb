@@ -93,4 +93,11 @@ Public Class OgcConnectionTests
         Assert.Equal("zones", zones.Name)
         Assert.Equal("Zones", zones.Title)
     End Sub
+
+    <Fact>
+    Public Sub Reads_Service_Access_Constraints()
+        Dim service As Service = Connect("wms130.xml").Capabilities.Service
+        Assert.Equal("none", service.Fees)
+        Assert.Equal("Attribution required", service.AccessContraints)
+    End Sub
 End Class

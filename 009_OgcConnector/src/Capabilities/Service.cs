@@ -85,7 +85,7 @@ namespace OgcConnector.Capabilities
                                     service.Abstract = reader.ReadString();
                                     break;
 
-                                case "AccessContraints":
+                                case "AccessConstraints":
                                     service.AccessContraints = reader.ReadString();
                                     break;
 

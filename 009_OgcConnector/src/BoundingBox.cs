@@ -132,7 +132,7 @@ namespace OgcConnector
                 // an element-name message.
                 if (ex is OgcConnectorException)
                     throw ex;
-                throw new OgcConnectorException(string.Format("Could not read {0} element.", XmlName), ex);
+                throw new OgcConnectorException(string.Format("Could not read {0} element.", xmlName), ex);
             }
         }
 

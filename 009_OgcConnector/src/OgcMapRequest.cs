@@ -145,8 +145,8 @@ namespace OgcConnector
         {
             get
             {
-                // null when the box is unset or the image size is below 1×1.
-                if (BoundingBox.IsNull || Width < 1 || Height < 1)
+                // null when the box is missing or unset or the image size is below 1×1.
+                if (BoundingBox == null || BoundingBox.IsNull || Width < 1 || Height < 1)
                     return null;
 
                 // Reaspect works on a copy, so the caller's box keeps its coordinates. For

@@ -60,22 +60,22 @@ namespace OgcConnector.Capabilities
                             switch (reader.Name)
                             {
                                 case "SupportSLD":
-                                    // Only the exact text "1" means true; "0", "true" or other
-                                    // text gives false. An empty attribute is skipped and keeps
-                                    // false.
-                                    userDefinedSymbolization.SupportSld = (value == "1");
+                                    // "1", or "true" as newer versions write it, means true; "0",
+                                    // "false" or other text gives false. An empty attribute is
+                                    // skipped and keeps false.
+                                    userDefinedSymbolization.SupportSld = (value == "1" || value == "true");
                                     break;
 
                                 case "UserLayer":
-                                    userDefinedSymbolization.UserLayer = (value == "1");
+                                    userDefinedSymbolization.UserLayer = (value == "1" || value == "true");
                                     break;
 
                                 case "UserStyle":
-                                    userDefinedSymbolization.UserStyle = (value == "1");
+                                    userDefinedSymbolization.UserStyle = (value == "1" || value == "true");
                                     break;
 
                                 case "RemoteWFS":
-                                    userDefinedSymbolization.RemoteWfs = (value == "1");
+                                    userDefinedSymbolization.RemoteWfs = (value == "1" || value == "true");
                                     break;
                             }
                         }

@@ -206,12 +206,18 @@ namespace OgcConnector
             int actual = 0;
             BinaryReader binaryReader = new BinaryReader(webResponse.GetResponseStream());
             MemoryStream ms = new MemoryStream();
-            while ((actual = binaryReader.Read(buffer, 0, 4096)) > 0)
+            try
             {
-                ms.Write(buffer, 0, actual);
+                while ((actual = binaryReader.Read(buffer, 0, 4096)) > 0)
+                {
+                    ms.Write(buffer, 0, actual);
+                }
             }
-            // Closing the reader also closes the response stream.
-            binaryReader.Close();
+            finally
+            {
+                // Closing the reader also closes the response stream, on an error too.
+                binaryReader.Close();
+            }
             return ms.ToArray();
         }
         /// <summary>

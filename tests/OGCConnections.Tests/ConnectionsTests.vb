@@ -49,9 +49,8 @@ Public Class ConnectionsTests
                      sources.Single(Function(s) s.Schema.Format = "image/jpeg").GetUrl(1, 1, 0))
     End Sub
 
-    <Fact>
-    Public Sub Wms_Service_Box_In_Another_Srs()
-        ' The saved capabilities of the local MapServer, served on a free port of this machine.
+    ''' <summary>The EPSG:4326 service box of the capabilities, served on a free port of this machine.</summary>
+    Private Shared Function ServiceBox(Capabilities As String) As BoundingBox
         Dim port As Integer
         Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         probe.Start() : port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port : probe.Stop()
@@ -59,7 +58,7 @@ Public Class ConnectionsTests
         Using server As New Net.HttpListener
             server.Prefixes.Add("http://127.0.0.1:" & port & "/")
             server.Start()
-            Dim body As Byte() = IO.File.ReadAllBytes(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "wms.xml"))
+            Dim body As Byte() = Text.Encoding.UTF8.GetBytes(Capabilities)
             server.BeginGetContext(Sub(result)
                                        Dim context = server.EndGetContext(result)
                                        context.Response.ContentType = "application/vnd.ogc.wms_xml"
@@ -68,12 +67,18 @@ Public Class ConnectionsTests
                                    End Sub, Nothing)
             Dim connections As New WMSConnections
             Assert.Equal(1, connections.getConnectionIndexByURL(url, True, Nothing))
-            Dim box As BoundingBox = connections.getBoundingBoxByURL(url.ToUpper, "EPSG:4326", Nothing)
-            Assert.Equal(-3.0, box.XMin, 3)
-            Assert.Equal(42.4523, box.YMin, 3)
-            Assert.Equal(-2.264, box.XMax, 3)
-            Assert.Equal(42.9903, box.YMax, 3)
+            Return connections.getBoundingBoxByURL(url.ToUpper, "EPSG:4326", Nothing)
         End Using
+    End Function
+
+    <Fact>
+    Public Sub Wms_Service_Box_In_Another_Srs()
+        ' The saved capabilities of the local MapServer.
+        Dim box As BoundingBox = ServiceBox(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "wms.xml")))
+        Assert.Equal(-3.0, box.XMin, 3)
+        Assert.Equal(42.4523, box.YMin, 3)
+        Assert.Equal(-2.264, box.XMax, 3)
+        Assert.Equal(42.9903, box.YMax, 3)
     End Sub
 
     <Fact>
@@ -87,27 +92,9 @@ Public Class ConnectionsTests
     Public Sub Wms_Service_Box_Declared_Only_In_Another_Code()
         ' The layers of wms.xml declare their boxes in EPSG:3857 alone, which is neither asked for nor a
         ' fallback; the top layer has its geographic box, as the local MapServer writes it.
-        Dim port As Integer
-        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        probe.Start() : port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port : probe.Stop()
-        Dim url As String = "http://127.0.0.1:" & port & "/wms?"
-        Using server As New Net.HttpListener
-            server.Prefixes.Add("http://127.0.0.1:" & port & "/")
-            server.Start()
-            Dim caps As String = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "wms.xml"))
-            caps = Text.RegularExpressions.Regex.Replace(caps, "<BoundingBox [^>]*/>", "<BoundingBox SRS=""EPSG:3857"" minx=""-333958.47"" miny=""5228627.44"" maxx=""-252027.33"" maxy=""5310449.87"" />")
-            caps = caps.Replace("<SRS>EPSG:4326</SRS>", "<SRS>EPSG:4326</SRS><LatLonBoundingBox minx=""-3.000000"" miny=""42.450009"" maxx=""-2.263996"" maxy=""42.992663"" />")
-            Dim body As Byte() = Text.Encoding.UTF8.GetBytes(caps)
-            server.BeginGetContext(Sub(result)
-                                       Dim context = server.EndGetContext(result)
-                                       context.Response.ContentType = "application/vnd.ogc.wms_xml"
-                                       context.Response.OutputStream.Write(body, 0, body.Length)
-                                       context.Response.Close()
-                                   End Sub, Nothing)
-            Dim connections As New WMSConnections
-            Assert.Equal(1, connections.getConnectionIndexByURL(url, True, Nothing))
-            Dim box As BoundingBox = connections.getBoundingBoxByURL(url, "EPSG:4326", Nothing)
-            Assert.Equal("-3;42.450009;-2.263996;42.992663", box.toString(";"))
-        End Using
+        Dim caps As String = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "wms.xml"))
+        caps = Text.RegularExpressions.Regex.Replace(caps, "<BoundingBox [^>]*/>", "<BoundingBox SRS=""EPSG:3857"" minx=""-333958.47"" miny=""5228627.44"" maxx=""-252027.33"" maxy=""5310449.87"" />")
+        caps = caps.Replace("<SRS>EPSG:4326</SRS>", "<SRS>EPSG:4326</SRS><LatLonBoundingBox minx=""-3.000000"" miny=""42.450009"" maxx=""-2.263996"" maxy=""42.992663"" />")
+        Assert.Equal("-3;42.450009;-2.263996;42.992663", ServiceBox(caps).toString(";"))
     End Sub
 End Class

@@ -93,6 +93,7 @@ Public Class RasterManager
         Loop
         Locked = True
 
+        Dim Mydoc As DocumentLock = Nothing
         Try
 
             Dim Doc As Document
@@ -102,7 +103,7 @@ Public Class RasterManager
                 Doc = oDoc
             End If
 
-            Dim Mydoc As DocumentLock = Doc.LockDocument()
+            Mydoc = Doc.LockDocument()
             Dim Db As Database = Doc.Database
             Dim ts As Transaction = Db.TransactionManager.StartTransaction
             Using ts
@@ -122,14 +123,16 @@ Public Class RasterManager
 
             End Using
 
-            Mydoc.Dispose()
             ts.Dispose()
 
         Catch ex As System.Exception
             System.Diagnostics.Debug.Print(ex.Message)
+            ' A failed read is not an absent raster, so the error goes on to the caller.
+            Throw
+        Finally
+            If Not IsNothing(Mydoc) Then Mydoc.Dispose()
+            Locked = False
         End Try
-
-        Locked = False
 
         Return Result
 

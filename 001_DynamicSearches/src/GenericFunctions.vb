@@ -56,9 +56,9 @@ Module GenericFunctions
                         ' document is cached and returned, and later queries find no nodes.
                         If xmlhttpResp.ContentType.Contains("/xml") = True Then
                             Using s = xmlhttpResp.GetResponseStream
-                                Dim XmlTextReader As New XmlTextReader(s)
-                                XmlTextReader.XmlResolver = Nothing
-                                xmlDoc.Load(XmlTextReader)
+                                Dim reader As New XmlTextReader(s)
+                                reader.XmlResolver = Nothing
+                                xmlDoc.Load(reader)
                             End Using
                         End If
                     End Using

@@ -24,7 +24,7 @@ Public Class Searches
     Private Sub LoadMain()
         ' ServicePointManager settings are process-wide. This callback accepts a server
         ' certificate only when there are no policy errors.
-        System.Net.ServicePointManager.ServerCertificateValidationCallback = Function(sender0 As Object, certificate As System.Security.Cryptography.X509Certificates.X509Certificate, chain As System.Security.Cryptography.X509Certificates.X509Chain, policyErrors As System.Net.Security.SslPolicyErrors)
+        System.Net.ServicePointManager.ServerCertificateValidationCallback = Function(sender As Object, certificate As System.Security.Cryptography.X509Certificates.X509Certificate, chain As System.Security.Cryptography.X509Certificates.X509Chain, policyErrors As System.Net.Security.SslPolicyErrors)
                                                                                   Return policyErrors = System.Net.Security.SslPolicyErrors.None
                                                                               End Function
         ' Restricts HTTPS requests made through ServicePointManager to TLS 1.1 and 1.2 for the
@@ -35,7 +35,7 @@ Public Class Searches
         If IO.File.Exists(pSourcePath & "searches.xml") Then
             ' When the local searches.xml is missing, nothing is loaded and the collection
             ' stays empty.
-            Dim doc As New XmlDocument
+            Dim doc As XmlDocument
             doc = GenericFunctions.GetDataFromUrl(pSourcePath & "searches.xml")
             Dim nav = doc.CreateNavigator
             ' Moves to the root element, which may carry a WebSource base address for every
@@ -46,7 +46,6 @@ Public Class Searches
             ' separator. If the web fetch throws, the local document and path are kept.
             If String.IsNullOrEmpty(webSource) = False Then
                 Try
-                    Dim webDoc = New XmlDocument
                     doc = GenericFunctions.GetDataFromUrl(webSource & "searches.xml")
                     ' The path is switched only after the web copy loads. From then on, level
                     ' lists, lang.xml and relations.xml are all read from the web source.
@@ -95,12 +94,12 @@ Public Class Searches
     ''' </summary>
     Private Function getLevelNames(fileName As String) As Dictionary(Of String, String)
         Dim lvlNames As New Dictionary(Of String, String)
-        System.Net.ServicePointManager.ServerCertificateValidationCallback = Function(sender0 As Object, certificate As System.Security.Cryptography.X509Certificates.X509Certificate, chain As System.Security.Cryptography.X509Certificates.X509Chain, policyErrors As System.Net.Security.SslPolicyErrors)
+        System.Net.ServicePointManager.ServerCertificateValidationCallback = Function(sender As Object, certificate As System.Security.Cryptography.X509Certificates.X509Certificate, chain As System.Security.Cryptography.X509Certificates.X509Chain, policyErrors As System.Net.Security.SslPolicyErrors)
                                                                                   Return policyErrors = System.Net.Security.SslPolicyErrors.None
                                                                               End Function
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
 
-        Dim doc As New XmlDocument
+        Dim doc As XmlDocument
         doc = GenericFunctions.GetDataFromUrl(pSourcePath & fileName & ".xml")
         Dim nameNodes As XmlNodeList = doc.SelectNodes("/list/name")
         For n As Integer = 0 To nameNodes.Count - 1
@@ -115,18 +114,18 @@ Public Class Searches
     ''' </summary>
     Private Function getTraductions(searchID As Integer) As Dictionary(Of String, String)
         Dim traductions As New Dictionary(Of String, String)
-        System.Net.ServicePointManager.ServerCertificateValidationCallback = Function(sender0 As Object, certificate As System.Security.Cryptography.X509Certificates.X509Certificate, chain As System.Security.Cryptography.X509Certificates.X509Chain, policyErrors As System.Net.Security.SslPolicyErrors)
+        System.Net.ServicePointManager.ServerCertificateValidationCallback = Function(sender As Object, certificate As System.Security.Cryptography.X509Certificates.X509Certificate, chain As System.Security.Cryptography.X509Certificates.X509Chain, policyErrors As System.Net.Security.SslPolicyErrors)
                                                                                   Return policyErrors = System.Net.Security.SslPolicyErrors.None
                                                                               End Function
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
 
-        Dim doc As New XmlDocument
+        Dim doc As XmlDocument
         doc = GenericFunctions.GetDataFromUrl(pSourcePath & "lang.xml")
         ' The numeric id is left unquoted, so it is compared as a number against the parent
         ' search's id attribute.
-        Dim tranductionNodes As XmlNodeList = doc.SelectNodes("/lang/search/traduction[../@id=" & searchID & "]")
-        For n As Integer = 0 To tranductionNodes.Count - 1
-            traductions.Add(tranductionNodes(n).Attributes("lang").Value, tranductionNodes(n).Attributes("value").Value)
+        Dim traductionNodes As XmlNodeList = doc.SelectNodes("/lang/search/traduction[../@id=" & searchID & "]")
+        For n As Integer = 0 To traductionNodes.Count - 1
+            traductions.Add(traductionNodes(n).Attributes("lang").Value, traductionNodes(n).Attributes("value").Value)
         Next
         Return traductions
     End Function
@@ -136,12 +135,12 @@ Public Class Searches
     ''' level file for CurLevel, and nested related elements go one level deeper.
     ''' </summary>
     Private Sub LoadRelations(ByVal srch As Search, ByVal DictLvls As Dictionary(Of Integer, String), ByVal CurLevel As Integer)
-        System.Net.ServicePointManager.ServerCertificateValidationCallback = Function(sender0 As Object, certificate As System.Security.Cryptography.X509Certificates.X509Certificate, chain As System.Security.Cryptography.X509Certificates.X509Chain, policyErrors As System.Net.Security.SslPolicyErrors)
+        System.Net.ServicePointManager.ServerCertificateValidationCallback = Function(sender As Object, certificate As System.Security.Cryptography.X509Certificates.X509Certificate, chain As System.Security.Cryptography.X509Certificates.X509Chain, policyErrors As System.Net.Security.SslPolicyErrors)
                                                                                   Return policyErrors = System.Net.Security.SslPolicyErrors.None
                                                                               End Function
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
 
-        Dim doc As New XmlDocument
+        Dim doc As XmlDocument
         doc = GenericFunctions.GetDataFromUrl(pSourcePath & "relations.xml")
         Dim rels As XmlNodeList = doc.SelectNodes("/relations/search/relation[../@id=" & srch.ID & "]")
         For i As Integer = 0 To rels.Count - 1
@@ -180,11 +179,11 @@ Public Class Searches
     ''' NullReferenceException follows.
     ''' </summary>
     Private Function getItem(sourceFile As String, itemID As String) As Relation
-        System.Net.ServicePointManager.ServerCertificateValidationCallback = Function(sender0 As Object, certificate As System.Security.Cryptography.X509Certificates.X509Certificate, chain As System.Security.Cryptography.X509Certificates.X509Chain, policyErrors As System.Net.Security.SslPolicyErrors)
+        System.Net.ServicePointManager.ServerCertificateValidationCallback = Function(sender As Object, certificate As System.Security.Cryptography.X509Certificates.X509Certificate, chain As System.Security.Cryptography.X509Certificates.X509Chain, policyErrors As System.Net.Security.SslPolicyErrors)
                                                                                   Return policyErrors = System.Net.Security.SslPolicyErrors.None
                                                                               End Function
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
-        Dim doc As New XmlDocument
+        Dim doc As XmlDocument
         doc = GenericFunctions.GetDataFromUrl(pSourcePath & sourceFile & ".xml")
         ' The id sits inside single quotes in the XPath, so it must not contain one.
         Dim item As XmlNode = doc.SelectSingleNode("/list/item[@id='" & itemID & "']")

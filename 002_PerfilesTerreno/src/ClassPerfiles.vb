@@ -100,7 +100,7 @@ Public Class Perfiles
         ' and clears the field, so the next call creates a new form.
         If IsNothing(formulario) Then
             formulario = New frmPerfil
-            AddHandler formulario.FormClosed, AddressOf fromulario_Closed
+            AddHandler formulario.FormClosed, AddressOf formulario_Closed
         End If
 
         Dim perfil As New List(Of DataPoint)
@@ -133,7 +133,7 @@ Public Class Perfiles
 
     End Sub
 
-    Private Sub fromulario_Closed()
+    Private Sub formulario_Closed()
         formulario.Dispose()
         formulario = Nothing
     End Sub

@@ -6,8 +6,8 @@ Public Class Security
     Private Shared lbtVector() As Byte = {&H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0}
     Private Shared lscryptoKey As String = "ENCRYPTION_KEY_PLACEHOLDER"
 
-    Public Shared Function psDecrypt(ByVal sQueryString As String) As String
-        If ((sQueryString) = "") Then
+    Public Shared Function psDecrypt(ByVal sCryptedVal As String) As String
+        If (sCryptedVal = "") Then
             Return ""
         End If
         Dim lbtString() As Byte
@@ -15,13 +15,13 @@ Public Class Security
         Dim md5 As New MD5CryptoServiceProvider()
 
         Try
-            lbtString = Convert.FromBase64String(sQueryString)
+            lbtString = Convert.FromBase64String(sCryptedVal)
 
             des.Key = md5.ComputeHash(ASCIIEncoding.ASCII.GetBytes(lscryptoKey))
             des.IV = lbtVector
             Dim mycryptoServiceProvider As ICryptoTransform = des.CreateDecryptor()
-            Dim lbCryptedData() As Byte = mycryptoServiceProvider.TransformFinalBlock(lbtString, 0, lbtString.Length)
-            Return ASCIIEncoding.ASCII.GetString(lbCryptedData)
+            Dim lbDecryptedData() As Byte = mycryptoServiceProvider.TransformFinalBlock(lbtString, 0, lbtString.Length)
+            Return ASCIIEncoding.ASCII.GetString(lbDecryptedData)
 
         Catch ex As Exception
             Throw ex

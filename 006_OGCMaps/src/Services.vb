@@ -327,8 +327,6 @@ Public Class Services
             Dim DS As New DataSet()
             Dim DT As DataTable = DS.Tables.Add("Services")
 
-            Dim Row(5) As String
-
             DT.Columns.Add("id")
             DT.Columns.Add("Name")
             DT.Columns.Add("Transparent")

@@ -11,7 +11,7 @@ Public Class WMS
     ''' <summary>
     ''' The number saved as &lt;WMS&gt; in the maps file.
     ''' </summary>
-    Public Property f As Integer
+    Public Property WMSNumber As Integer
     Public Property Transparent As Boolean
     Public Property ImageFormat As String
     Public Property MapMode As MapMode

@@ -68,7 +68,7 @@ Public Class WMSMaps
                     NewWMS.Locked = False
                 End If
                 NewWMS.Name = node.Current.SelectSingleNode("Name").Value
-                NewWMS.f = PunComa(node.Current.SelectSingleNode("WMS").Value)
+                NewWMS.WMSNumber = PunComa(node.Current.SelectSingleNode("WMS").Value)
                 NewWMS.Transparent = node.Current.SelectSingleNode("Transparent").Value
                 NewWMS.ImageFormat = node.Current.SelectSingleNode("ImageFormat").Value
                 NewWMS.SRS = node.Current.SelectSingleNode("SRS").Value
@@ -130,19 +130,19 @@ Public Class WMSMaps
                 ' Only local maps, which have positive ids, are written. Remote maps come back
                 ' from the WebSource.
                 If Map.id > 0 Then
-                    Dim NodService As XmlNode = XmlDoc.CreateElement("Map")
+                    Dim NodMap As XmlNode = XmlDoc.CreateElement("Map")
                     Dim AttID As XmlAttribute = XmlDoc.CreateAttribute("id")
                     AttID.Value = Map.id
-                    NodService.Attributes.Append(AttID)
+                    NodMap.Attributes.Append(AttID)
                     Dim AttLocked As XmlAttribute = XmlDoc.CreateAttribute("locked")
                     If Map.Locked Then AttLocked.Value = 1 Else AttLocked.Value = 0
-                    NodService.Attributes.Append(AttLocked)
-                    AddChild(XmlDoc, NodService, "Name", Map.Name)
-                    AddChild(XmlDoc, NodService, "WMS", Map.f)
-                    AddChild(XmlDoc, NodService, "Transparent", Map.Transparent)
-                    AddChild(XmlDoc, NodService, "ImageFormat", Map.ImageFormat)
-                    AddChild(XmlDoc, NodService, "SRS", Map.SRS)
-                    AddChild(XmlDoc, NodService, "Mode", Map.MapMode)
+                    NodMap.Attributes.Append(AttLocked)
+                    AddChild(XmlDoc, NodMap, "Name", Map.Name)
+                    AddChild(XmlDoc, NodMap, "WMS", Map.WMSNumber)
+                    AddChild(XmlDoc, NodMap, "Transparent", Map.Transparent)
+                    AddChild(XmlDoc, NodMap, "ImageFormat", Map.ImageFormat)
+                    AddChild(XmlDoc, NodMap, "SRS", Map.SRS)
+                    AddChild(XmlDoc, NodMap, "Mode", Map.MapMode)
 
                     Dim ColLayers As XmlNode = XmlDoc.CreateElement("Layers")
                     For lngColLoop As Integer = 1 To Map.Layers.Count
@@ -155,8 +155,8 @@ Public Class WMSMaps
                         AddChild(XmlDoc, NodLayer, "Queryable", Layer.Queryable)
                         ColLayers.AppendChild(NodLayer)
                     Next
-                    NodService.AppendChild(ColLayers)
-                    Root.AppendChild(NodService)
+                    NodMap.AppendChild(ColLayers)
+                    Root.AppendChild(NodMap)
                 End If
             Next
             XmlDoc.Save(getFileName)
@@ -184,21 +184,21 @@ Public Class WMSMaps
     ''' (negative) ids exist it is 1.
     ''' </summary>
     Public Function Add(Name As String, WMS As Integer, Transparent As Boolean, ImageFormat As String, SRS As String, MapMode As MapMode) As Integer
-        Dim Serv As New WMS(pService)
-        Serv.Name = Name
-        Serv.f = WMS
-        Serv.Transparent = Transparent
-        Serv.ImageFormat = ImageFormat
-        Serv.SRS = SRS
-        Serv.MapMode = MapMode
-        Serv.Layers = New Layers(pService)
+        Dim NewWMS As New WMS(pService)
+        NewWMS.Name = Name
+        NewWMS.WMSNumber = WMS
+        NewWMS.Transparent = Transparent
+        NewWMS.ImageFormat = ImageFormat
+        NewWMS.SRS = SRS
+        NewWMS.MapMode = MapMode
+        NewWMS.Layers = New Layers(pService)
         Dim intID As Integer = 0
         For Each M As IMap In pMaps
             If M.id > intID Then intID = M.id
         Next
-        Serv.id = intID + 1
-        Add(Serv)
-        Return Serv.id
+        NewWMS.id = intID + 1
+        Add(NewWMS)
+        Return NewWMS.id
     End Function
 
     ''' <summary>
@@ -211,7 +211,7 @@ Public Class WMSMaps
             If M.id = Map.id Then
                 MsgBox(pLang.getText4Key("maps.ERROR.IDExists").Replace("*", Map.id), MsgBoxStyle.ApplicationModal, pAppName)
                 Return
-            ElseIf M.Name = Map.Name And M.f = CType(Map, WMS).f Then
+            ElseIf M.Name = Map.Name And M.WMSNumber = CType(Map, WMS).WMSNumber Then
                 MsgBox(pLang.getText4Key("maps.ERROR.NameExists").Replace("*", Map.Name), MsgBoxStyle.ApplicationModal, pAppName)
                 Return
             End If

@@ -18,7 +18,7 @@ Public Class WMTS
     ''' <summary>
     ''' The number saved as &lt;WMTS&gt; in the maps file.
     ''' </summary>
-    Public Property g As Integer
+    Public Property WMTSNumber As Integer
     Public Property ImageFormat As String
 
     Public Sub New(Name As String, Service As Service, LayerName As String, ImageFormat As String, SRS As String)

@@ -23,8 +23,7 @@ Public Class WMTSMaps
 
     Private Function getMyPath() As String
         Dim dllInfo As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
-        Dim path As String = dllInfo.Location.Substring(0, dllInfo.Location.Length - dllInfo.Location.Split(IO.Path.DirectorySeparatorChar).GetValue(dllInfo.Location.Split(IO.Path.DirectorySeparatorChar).GetUpperBound(0)).ToString.Length)
-        Return path
+        Return dllInfo.Location.Substring(0, dllInfo.Location.Length - dllInfo.Location.Split(IO.Path.DirectorySeparatorChar).GetValue(dllInfo.Location.Split(IO.Path.DirectorySeparatorChar).GetUpperBound(0)).ToString.Length)
     End Function
 
     Private Function getFileName() As String
@@ -55,9 +54,9 @@ Public Class WMTSMaps
                 If Local = False Or xpIterator.Current.GetAttribute("locked", String.Empty) = "1" Then locked = True
                 Dim LayerName As String = xpIterator.Current.SelectSingleNode("LayerName").Value
                 Dim SRS As String = xpIterator.Current.SelectSingleNode("TileMatrix").Value
-                Dim WMTSService As New WMTS(xpIterator.Current.SelectSingleNode("Name").Value, pService, LayerName, xpIterator.Current.SelectSingleNode("ImageFormat").Value, SRS) With {.id = id, .Locked = locked}
-                If Not Local Then WMTSService.id = -WMTSService.id
-                Add(WMTSService)
+                Dim NewWMTS As New WMTS(xpIterator.Current.SelectSingleNode("Name").Value, pService, LayerName, xpIterator.Current.SelectSingleNode("ImageFormat").Value, SRS) With {.id = id, .Locked = locked}
+                If Not Local Then NewWMTS.id = -NewWMTS.id
+                Add(NewWMTS)
             Loop
         Catch ex As Exception
             If Local = False Then
@@ -117,7 +116,7 @@ Public Class WMTSMaps
 
                     AddChild(xmlDoc, Map, "Name", WMTS.Name)
                     AddChild(xmlDoc, Map, "LayerName", WMTS.LayerName)
-                    AddChild(xmlDoc, Map, "WMTS", WMTS.g)
+                    AddChild(xmlDoc, Map, "WMTS", WMTS.WMTSNumber)
                     AddChild(xmlDoc, Map, "ImageFormat", WMTS.ImageFormat)
                     AddChild(xmlDoc, Map, "TileMatrix", WMTS.SRS)
                     Maps.AppendChild(Map)
@@ -145,7 +144,7 @@ Public Class WMTSMaps
     End Property
 
     Public Function Add(Name As String, Service As Service, LayerName As String, ImageFormat As String, SRS As String) As Integer
-        Dim WMTSService As New WMTS(Name, pService, LayerName, ImageFormat, SRS)
+        Dim NewWMTS As New WMTS(Name, pService, LayerName, ImageFormat, SRS)
         Dim ID As Integer = 0
 
         For Each Map As IMap In pMaps
@@ -154,10 +153,10 @@ Public Class WMTSMaps
             End If
         Next Map
 
-        WMTSService.id = ID + 1
-        Add(WMTSService)
+        NewWMTS.id = ID + 1
+        Add(NewWMTS)
 
-        Return WMTSService.id
+        Return NewWMTS.id
     End Function
 
     Public Sub Add(Map As IMap) Implements IMaps.Add
@@ -167,7 +166,7 @@ Public Class WMTSMaps
                 MsgBox(pLang.getText4Key("maps.ERROR.IDExists").Replace("*", Map.id), , pAppName)
                 Exit Sub
             End If
-            If ExistingMap.Name = Map.Name And ExistingMap.g = DirectCast(Map, WMTS).g Then
+            If ExistingMap.Name = Map.Name And ExistingMap.WMTSNumber = DirectCast(Map, WMTS).WMTSNumber Then
                 MsgBox(pLang.getText4Key("maps.ERROR.NameExists").Replace("*", Map.Name), , pAppName)
                 Exit Sub
             End If

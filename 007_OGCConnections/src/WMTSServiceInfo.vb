@@ -25,15 +25,15 @@ Public Class WMTSServiceInfo
             ' The retry happens only when the first request produced no response and the address
             ' does not already contain request=getcapabilities.
             If IsNothing(response) And URL.IndexOf("request=getcapabilities", StringComparison.InvariantCultureIgnoreCase) < 0 Then
-                Dim look4ster As String
+                Dim querySeparator As String
                 ' A base address with no query gets "?service=wmts&request=getcapabilities"
                 ' appended. One that already has a query, such as "?key=1", gets
                 ' "&service=wmts&request=getcapabilities" appended.
                 If URL.IndexOf("?", StringComparison.InvariantCultureIgnoreCase) < 0 Then
-                    look4ster = "?"
-                Else : look4ster = "&"
+                    querySeparator = "?"
+                Else : querySeparator = "&"
                 End If
-                wr = Net.WebRequest.Create(URL & look4ster & "service=wmts&request=getcapabilities")
+                wr = Net.WebRequest.Create(URL & querySeparator & "service=wmts&request=getcapabilities")
                 ' This second request is not wrapped, so its exceptions leave the constructor.
                 response = wr.GetResponse
             End If
@@ -49,18 +49,18 @@ Public Class WMTSServiceInfo
             Dim capabilities() As Byte = capabStream.ToArray
             capabStream.Dispose()
 
-            Dim x As New Xml.Serialization.XmlSerializer(GetType(BruTile.Wmts.Generated.Capabilities))
+            Dim serializer As New Xml.Serialization.XmlSerializer(GetType(BruTile.Wmts.Generated.Capabilities))
             'deserializer reads bytes now, not a stream resource
-            Using z As New IO.MemoryStream(capabilities)
-                Using r As New IO.StreamReader(z)
-                    pServiceCapabilities = x.Deserialize(r)
+            Using deserializeStream As New IO.MemoryStream(capabilities)
+                Using reader As New IO.StreamReader(deserializeStream)
+                    pServiceCapabilities = serializer.Deserialize(reader)
                 End Using
             End Using
 
-            Using z2 As New IO.MemoryStream(capabilities)
+            Using parseStream As New IO.MemoryStream(capabilities)
                 ' BruTile builds the tile sources used by every layer query. Extents reported by
                 ' GetBBox are the ones this parse produced with Natural axis order.
-                pTileSources = BruTile.Wmts.WmtsParser.Parse(z2, BruTile.Wmts.BoundingBoxAxisOrderInterpretation.Natural)
+                pTileSources = BruTile.Wmts.WmtsParser.Parse(parseStream, BruTile.Wmts.BoundingBoxAxisOrderInterpretation.Natural)
             End Using
         End If
     End Sub
@@ -72,14 +72,12 @@ Public Class WMTSServiceInfo
     Private Function CopyAndClose(inputStream As IO.Stream) As IO.Stream
       Const c_bufSize As Integer = 256
       Dim data((c_bufSize) - 1) As Byte
-      Dim censored As New IO.MemoryStream
+      Dim copy As New IO.MemoryStream
 
-      ' The literal 256 must stay equal to c_bufSize, because the buffer holds exactly that many
-      ' bytes.
       Try
-        Dim readSize As Integer = inputStream.Read(data, 0, 256)
+        Dim readSize As Integer = inputStream.Read(data, 0, c_bufSize)
         Do While readSize > 0
-          censored.Write(data, 0, readSize)
+          copy.Write(data, 0, readSize)
           readSize = inputStream.Read(data, 0, c_bufSize)
         Loop
       Finally
@@ -90,8 +88,8 @@ Public Class WMTSServiceInfo
 
       ' The stream is rewound so readers start at the first byte rather than at the end left by
       ' the writes.
-      censored.Position = 0
-      Return CType(censored, IO.Stream)
+      copy.Position = 0
+      Return copy
     End Function
 
     ''' <summary>

@@ -11,7 +11,7 @@ Imports Microsoft.VisualBasic.MsgBoxStyle
 ''' </summary>
 Module DocHandlers
     Private tmr As System.Windows.Forms.Timer = Nothing
-    Private tmrO As Object
+    Private tmrDoc As Object
     Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Long) As Integer
 
     Public Function getActiveDocMapGetter(lbUpdating As Label, context As SynchronizationContext) As MapGettingFunctions
@@ -48,11 +48,11 @@ Module DocHandlers
     Public Sub cmdEnded(o As Object, e As CommandEventArgs)
         If Not ConfigLoader.Config.AutoRequest Then Exit Sub
         Dim activeMapGetter As MapGettingFunctions = DocHandlers.getActiveDocMapGetter(Nothing, SynchronizationContext.Current)
-        Dim immapgetter As MapGettingFunctions = DocHandlers.getDocMapGetter(Nothing, CType(o, Document), SynchronizationContext.Current)
-        If Not IsNothing(activeMapGetter) AndAlso Not IsNothing(immapgetter) Then
-            If activeMapGetter.Equals(immapgetter) Then
+        Dim docMapGetter As MapGettingFunctions = DocHandlers.getDocMapGetter(Nothing, CType(o, Document), SynchronizationContext.Current)
+        If Not IsNothing(activeMapGetter) AndAlso Not IsNothing(docMapGetter) Then
+            If activeMapGetter.Equals(docMapGetter) Then
                 Try
-                    If e.GlobalCommandName = "ZOOM" Or e.GlobalCommandName = "MAPUICMDPICKSET" Then DocHandlers.getDocMapGetter(Nothing, CType(o, Document), SynchronizationContext.Current).GetBG(True)
+                    If e.GlobalCommandName = "ZOOM" Or e.GlobalCommandName = "MAPUICMDPICKSET" Then docMapGetter.GetBG(True)
                 Catch ex As System.Exception
                     Debug.Print(ex.Message)
                 End Try
@@ -62,28 +62,27 @@ Module DocHandlers
     Public Sub cmdPointed(o As Object, e As PointMonitorEventArgs)
         If Not ConfigLoader.Config.AutoRequest Then Exit Sub
         Dim activeMapGetter As MapGettingFunctions = DocHandlers.getActiveDocMapGetter(Nothing, SynchronizationContext.Current)
-        Dim immapgetter As MapGettingFunctions = DocHandlers.getDocMapGetter(Nothing, CType(o, Editor).Document, SynchronizationContext.Current)
-        If Not IsNothing(activeMapGetter) AndAlso Not IsNothing(immapgetter) Then
-            If activeMapGetter.Equals(immapgetter) Then
-                Dim m As MapGettingFunctions = getActiveDocMapGetter(Nothing, SynchronizationContext.Current)
+        Dim docMapGetter As MapGettingFunctions = DocHandlers.getDocMapGetter(Nothing, CType(o, Editor).Document, SynchronizationContext.Current)
+        If Not IsNothing(activeMapGetter) AndAlso Not IsNothing(docMapGetter) Then
+            If activeMapGetter.Equals(docMapGetter) Then
                 Try
                     ' In a layout, CVPORT 1 means the cursor is in paper space rather than in a
                     ' viewport, so no fetch is made. The first move after switching layout is
                     ' always let through.
-                    If m.oldSpace = LayoutManager.Current.CurrentLayout Then
-                        If Not String.Equals(m.oldSpace, "model", StringComparison.InvariantCultureIgnoreCase) Then
+                    If activeMapGetter.oldSpace = LayoutManager.Current.CurrentLayout Then
+                        If Not String.Equals(activeMapGetter.oldSpace, "model", StringComparison.InvariantCultureIgnoreCase) Then
                             If Core.Application.GetSystemVariable("CVPORT") = 1 Then Exit Sub
                         End If
-                    Else : m.oldSpace = LayoutManager.Current.CurrentLayout
+                    Else : activeMapGetter.oldSpace = LayoutManager.Current.CurrentLayout
                     End If
-                    Dim e2 As New ExtensionPeticion(ConfigLoader.Config.getServiceBox, ConfigLoader.Config.ActSRID)
+                    Dim viewExtent As New ExtensionPeticion(ConfigLoader.Config.getServiceBox, ConfigLoader.Config.ActSRID)
                     ' Extents are compared as text joined by "; ", so any change of size or
                     ' coordinates starts a fetch. The new values are stored only after GetBG
                     ' returns without throwing, so a failed fetch is retried on the next move.
-                    If m.oldSize <> e2.ViewSize Or m.oldBox <> e2.Box.toString("; ") Then
-                        m.GetBG(True)
-                        m.oldSize = e2.ViewSize
-                        m.oldBox = e2.Box.toString("; ")
+                    If activeMapGetter.oldSize <> viewExtent.ViewSize Or activeMapGetter.oldBox <> viewExtent.Box.toString("; ") Then
+                        activeMapGetter.GetBG(True)
+                        activeMapGetter.oldSize = viewExtent.ViewSize
+                        activeMapGetter.oldBox = viewExtent.Box.toString("; ")
                     End If
                 Catch ex As System.Exception
                     Debug.Print(ex.Message)
@@ -94,14 +93,14 @@ Module DocHandlers
     Public Sub viewChanged(o As Object, e As EventArgs)
         If Not ConfigLoader.Config.AutoRequest Then Exit Sub
         Dim activeMapGetter As MapGettingFunctions = DocHandlers.getActiveDocMapGetter(Nothing, SynchronizationContext.Current)
-        Dim immapgetter As MapGettingFunctions = DocHandlers.getDocMapGetter(Nothing, CType(o, Document), SynchronizationContext.Current)
-        If Not IsNothing(activeMapGetter) AndAlso Not IsNothing(immapgetter) Then
-            If activeMapGetter.Equals(immapgetter) Then
+        Dim docMapGetter As MapGettingFunctions = DocHandlers.getDocMapGetter(Nothing, CType(o, Document), SynchronizationContext.Current)
+        If Not IsNothing(activeMapGetter) AndAlso Not IsNothing(docMapGetter) Then
+            If activeMapGetter.Equals(docMapGetter) Then
                 Try
                     ' Each view change restarts the 500 ms timer, so a burst of changes causes a
-                    ' single fetch. tmrO keeps the document from the event that created the timer.
+                    ' single fetch. tmrDoc keeps the document from the event that created the timer.
                     If IsNothing(tmr) Then
-                        tmrO = o
+                        tmrDoc = o
                         tmr = New System.Windows.Forms.Timer
                         tmr.Interval = 500
                         AddHandler tmr.Tick, AddressOf tmrTick
@@ -116,14 +115,14 @@ Module DocHandlers
     Private Sub tmrTick()
         ' The fetch waits while any of the checked keys or mouse buttons is down, and the timer
         ' keeps ticking every 500 ms until all are up.
-        If GetAsyncKeyState(CInt(ConsoleModifiers.Control)) = 0 AndAlso GetAsyncKeyState(1) = 0 AndAlso GetAsyncKeyState(2) = 0 AndAlso GetAsyncKeyState(5) = 0 AndAlso GetAsyncKeyState(5) = 0 Then
+        If GetAsyncKeyState(Keys.MButton) = 0 AndAlso GetAsyncKeyState(Keys.LButton) = 0 AndAlso GetAsyncKeyState(Keys.RButton) = 0 AndAlso GetAsyncKeyState(Keys.XButton1) = 0 AndAlso GetAsyncKeyState(Keys.XButton1) = 0 Then
             tmr.Stop()
             Try
                 Dim activeMapGetter As MapGettingFunctions = DocHandlers.getActiveDocMapGetter(Nothing, SynchronizationContext.Current)
-                Dim immapgetter As MapGettingFunctions = DocHandlers.getDocMapGetter(Nothing, CType(tmrO, Document), SynchronizationContext.Current)
-                If Not IsNothing(activeMapGetter) AndAlso Not IsNothing(immapgetter) Then
-                    If activeMapGetter.Equals(immapgetter) Then
-                        immapgetter.GetBG(True)
+                Dim docMapGetter As MapGettingFunctions = DocHandlers.getDocMapGetter(Nothing, CType(tmrDoc, Document), SynchronizationContext.Current)
+                If Not IsNothing(activeMapGetter) AndAlso Not IsNothing(docMapGetter) Then
+                    If activeMapGetter.Equals(docMapGetter) Then
+                        docMapGetter.GetBG(True)
                     End If
                 End If
             Catch ex As System.Exception
@@ -132,7 +131,7 @@ Module DocHandlers
             ' Clearing tmr lets the next view change build a fresh timer.
             tmr.Dispose()
             tmr = Nothing
-            tmrO = Nothing
+            tmrDoc = Nothing
         End If
     End Sub
     Public Sub CancelCommands()
@@ -140,7 +139,7 @@ Module DocHandlers
         ' editor; it is sent without echo.
         AppActivate(Core.Application.MainWindow.Text)
         If Not IsNothing(Core.Application.DocumentManager.MdiActiveDocument) Then
-            Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute(ChrW(27), False, True, False)
+            Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute(ChrW(Keys.Escape), False, True, False)
         End If
     End Sub
 End Module

@@ -25,7 +25,6 @@ Public Class Zooming
     Public Shared Sub Center(ByVal X As Double, ByVal Y As Double)
         Dim V_windowsize As Double
         Dim H_windowsize As Double
-        Dim centro As Point3d = Application.GetSystemVariable("VIEWCTR")
         Dim ScreenSize As Point2d = Application.GetSystemVariable("SCREENSIZE")
 
 
@@ -43,7 +42,7 @@ Public Class ExtensionPeticion
     Private out_Escala As Double
     Private out_largura As Double
     Private out_altura As Double
-    Private out_viusize As Double
+    Private out_viewsize As Double
     Public ReadOnly Property Box As OGCConnections.BoundingBox
         Get
             Return out_Box
@@ -69,7 +68,7 @@ Public Class ExtensionPeticion
     End Property
     Public ReadOnly Property ViewSize As Double
         Get
-            Return out_viusize
+            Return out_viewsize
         End Get
     End Property
 
@@ -80,13 +79,11 @@ Public Class ExtensionPeticion
         Dim Screensize As Point2d
 
         If (String.Equals(LayoutManager.Current.CurrentLayout, "model", StringComparison.InvariantCultureIgnoreCase) = False) Then
-            Dim cv As ObjectId
             Dim DataBBDD As Database = Application.DocumentManager.MdiActiveDocument.Database
             Using tran As Transaction = DataBBDD.TransactionManager.StartTransaction
                 ' In a layout with paper space active (CVPORT 1), the editor switches into model
                 ' space so that the current viewport object is a model viewport.
                 If (Application.GetSystemVariable("CVPORT") = 1) Then Application.DocumentManager.MdiActiveDocument.Editor.SwitchToModelSpace()
-                cv = Application.DocumentManager.MdiActiveDocument.Database.PaperSpaceVportId
                 Dim CurrentView As Viewport = TryCast(tran.GetObject(Application.DocumentManager.MdiActiveDocument.Editor.CurrentViewportObjectId, OpenMode.ForRead), Viewport)
 
                 Center = New Point3d(CurrentView.ViewCenter.X, CurrentView.ViewCenter.Y, 0)
@@ -130,7 +127,7 @@ Public Class ExtensionPeticion
         p_Box = MaxBBox
 
         Try
-            GetActualViewExtent(NuevoXMin, NuevoYMin, NuevoXMax, NuevoYMax, out_largura, out_altura, out_viusize)
+            GetActualViewExtent(NuevoXMin, NuevoYMin, NuevoXMax, NuevoYMax, out_largura, out_altura, out_viewsize)
 
             Dim perdida_extent As Boolean = False
             Dim extent_cambiado As Boolean = False
@@ -179,9 +176,9 @@ Public Class ExtensionPeticion
                 ' Map units per pixel of the current view. Keeping it fixed preserves the ground
                 ' resolution: 1000 units over 500 px gives 2, so a clipped width of 600 units
                 ' becomes 300 px.
-                Dim relrelext As Double = out_viusize / out_largura
-                out_largura = (NuevoXMax - NuevoXMin) / relrelext
-                out_altura = (NuevoYMax - NuevoYMin) / relrelext
+                Dim unitsPerPixel As Double = out_viewsize / out_largura
+                out_largura = (NuevoXMax - NuevoXMin) / unitsPerPixel
+                out_altura = (NuevoYMax - NuevoYMin) / unitsPerPixel
             End If
             out_Box = New OGCConnections.BoundingBox(NuevoXMin, NuevoYMin, NuevoXMax, NuevoYMax)
             Select Case SRID
@@ -196,9 +193,7 @@ Public Class ExtensionPeticion
                 Case 4326, 84
                     ' Geographic corners are projected to EPSG:23030 so that the metric formula
                     ' below can be applied.
-                    Dim escala23030 As New CSTransform.CSPoint(out_Box.XMin, out_Box.YMin, "EPSG:4326")
-
-                    Dim minp As CSTransform.CSPoint = escala23030.TransformToCS("EPSG:23030")
+                    Dim minp As CSTransform.CSPoint = (New CSTransform.CSPoint(out_Box.XMin, out_Box.YMin, "EPSG:4326")).TransformToCS("EPSG:23030")
                     Dim maxp As CSTransform.CSPoint = (New CSTransform.CSPoint(out_Box.XMax, out_Box.YMax, "EPSG:4326")).TransformToCS("EPSG:23030")
                     If out_largura < out_altura Then
                         out_Escala = ((maxp.X + minp.X) / 2 - minp.X) * 7086.61 / out_largura

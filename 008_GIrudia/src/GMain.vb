@@ -90,7 +90,7 @@ Public Class GMain
         ' ServicePointManager is process-wide, so this applies to every request made through it in
         ' the process. A certificate is accepted only when there are no policy errors.
         ServicePointManager.ServerCertificateValidationCallback =
-        Function(sendera, certificate, chain, sslPolicyErrors)
+        Function(certSender, certificate, chain, sslPolicyErrors)
             Return sslPolicyErrors = System.Net.Security.SslPolicyErrors.None
         End Function
         ' Restricts outgoing connections to TLS 1.1 and 1.2.
@@ -384,10 +384,10 @@ Public Class GMain
     Private Sub cbMapas_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbMapas.SelectedIndexChanged
         ' This reverses the encoding in loadMapCombo: the text after "|" is split at "@" into map
         ' id and service id. It needs a selected item.
-        Dim serciveMapIDs As String() = cbMapas.SelectedItem.ToString.Split("|")(1).Split("@")
-        If Not ConfigLoader.Config.ActMapID = serciveMapIDs(0) Or Not ConfigLoader.Config.ActServiceID = serciveMapIDs(1) Then
-            ConfigLoader.Config.ActMapID = serciveMapIDs(0)
-            ConfigLoader.Config.ActServiceID = serciveMapIDs(1)
+        Dim mapServiceIDs As String() = cbMapas.SelectedItem.ToString.Split("|")(1).Split("@")
+        If Not ConfigLoader.Config.ActMapID = mapServiceIDs(0) Or Not ConfigLoader.Config.ActServiceID = mapServiceIDs(1) Then
+            ConfigLoader.Config.ActMapID = mapServiceIDs(0)
+            ConfigLoader.Config.ActServiceID = mapServiceIDs(1)
             ConfigLoader.Config.Save()
         End If
 
@@ -544,7 +544,7 @@ Public Class GMain
     End Sub
 
 
-    Private Sub GetLidarHeightToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles mnuGetLidarHeight.Click
+    Private Sub mnuGetLidarHeight_Click(sender As Object, e As EventArgs) Handles mnuGetLidarHeight.Click
         ShowPnl(pnlLIDAR)
 
     End Sub

@@ -32,8 +32,8 @@ Module GenericFunctions
                     Dim message As New HttpRequestMessage(HttpMethod.Get, source)
                     Dim response = client.SendAsync(message, HttpCompletionOption.ResponseHeadersRead).Result
                     While response.StatusCode = Net.HttpStatusCode.Moved Or response.StatusCode = Net.HttpStatusCode.Found
-                        Dim newRequest As String = response.Headers.Location.ToString()
-                        message = New HttpRequestMessage(HttpMethod.Get, newRequest)
+                        Dim url As String = response.Headers.Location.ToString()
+                        message = New HttpRequestMessage(HttpMethod.Get, url)
                         response = client.SendAsync(message).Result
                     End While
                     Using streamResp = response.Content.ReadAsStreamAsync().Result

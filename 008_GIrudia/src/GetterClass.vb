@@ -52,8 +52,7 @@ Public Class GetterClass
     ''' DownloadPage.
     ''' </summary>
     Private Sub DownloadFileCompleted(ByVal sender As Object, ByVal e As AsyncCompletedEventArgs)
-        Dim _wc As WebClient = CType(sender, WebClient)
-        _wc.Dispose()
+        CType(sender, WebClient).Dispose()
         If IsNothing(e.Error) Then
             'control to verify coherence
             Dim isValid As Boolean = True

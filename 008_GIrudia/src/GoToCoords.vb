@@ -49,7 +49,7 @@ Public Class GoToCoords
     End Sub
 
     Private Function limitTextInput(Source As Object, KeyChar As Char) As Char
-        If "0123456789".Contains(KeyChar) Or AscW(KeyChar) = 8 Then
+        If "0123456789".Contains(KeyChar) Or AscW(KeyChar) = Keys.Back Then
             'Si el numero pulsado es un numero o un backspace
             Return KeyChar
         ElseIf KeyChar = "-" Then
@@ -61,7 +61,7 @@ Public Class GoToCoords
         ElseIf KeyChar = "." Or KeyChar = "," Then
             If Not Source.text.ToString.Contains(".") Then
                 ' A comma is stored as a point, so the text holds at most one decimal separator.
-                Return ".".ToCharArray()(0)
+                Return "."c
             Else
                 Return Nothing
             End If
@@ -77,8 +77,6 @@ Public Class GoToCoords
     Private Sub btCancel_Click(sender As Object, e As EventArgs) Handles btCancel.Click
         RaiseEvent SearchCancelled()
     End Sub
-
-    Dim changing As Boolean = False
 
     Private Sub cbSRS_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbSRS.SelectedIndexChanged
         ' Rows 0 and 1 take metres. Any other choice takes degrees.

@@ -294,12 +294,12 @@ Public Class MapEditor
         If SelectedNodes.Count = 0 Or tbMapName.Text = "" Or cbImageFormat.SelectedIndex < 0 Or cbSRS.SelectedIndex < 0 Then
             MsgBox(Config.Lang.getText4Key("Asistant.ERROR.NoMapInfo"), MsgBoxStyle.Information, Config.AppName)
         Else
-            Dim TMS As OGCMaps.Service = Nothing
+            Dim Service As OGCMaps.Service = Nothing
 
             ' Config.Services is indexed from 1. Services are matched by URL, ignoring case.
             For c As Integer = 1 To Config.Services.Count
                 If Config.Services.Item(c).URL.ToLower = CurConn.Url.ToLower Then
-                    TMS = Config.Services.Item(c)
+                    Service = Config.Services.Item(c)
                     Exit For
                 End If
             Next
@@ -316,10 +316,10 @@ Public Class MapEditor
 
             ' The layer list is replaced, not merged. Unchecked layers are dropped, and the new
             ' order follows the tree order.
-            CurMap.Layers = New OGCMaps.Layers(TMS)
+            CurMap.Layers = New OGCMaps.Layers(Service)
 
-            For Each curLayer As String In SelectedNodes
-                Dim sLayer() As String = curLayer.Split("|")
+            For Each NodeTag As String In SelectedNodes
+                Dim sLayer() As String = NodeTag.Split("|")
                 ' Add takes name, title, style, legend and queryable, so the Tag fields are
                 ' reordered here. CBool parses the "True"/"False" text produced by concatenating a
                 ' Boolean.
@@ -327,7 +327,7 @@ Public Class MapEditor
             Next
 
 
-            TMS.Maps.Save()
+            Service.Maps.Save()
             ' Services are reloaded after saving, so other users of Config see the saved list.
             Config.LoadServices()
             DialogResult = DialogResult.OK

@@ -15,8 +15,6 @@ Class MarcoLIDAR
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
 
         Dim ed As Editor = doc.Editor
-        ' Referéncia a la base de datos actual
-        Dim db As Database = HostApplicationServices.WorkingDatabase
         Dim tm As Autodesk.AutoCAD.ApplicationServices.TransactionManager = doc.TransactionManager
         'Gestor de Transacciones de la base de datos
         ' Empezamos la transacción

@@ -29,7 +29,7 @@ Public Class RasterManager
 
 
         Dim Doc As Document
-        Dim Mydoc As DocumentLock = Nothing
+        Dim docLock As DocumentLock = Nothing
         Try
             ' When no document is given, the active document is used.
             If IsNothing(oDoc) Then
@@ -39,7 +39,7 @@ Public Class RasterManager
             End If
 
             ' The document is locked so it can be written from outside a command context.
-            Mydoc = Doc.LockDocument()
+            docLock = Doc.LockDocument()
             Dim Db As Database = Doc.Database
             Dim ts As Transaction = Db.TransactionManager.StartTransaction
             Using ts
@@ -78,7 +78,7 @@ Public Class RasterManager
             ts.Dispose()
         Finally
             ' A failure still frees the document and the flag, so later calls don't wait forever.
-            If Not IsNothing(Mydoc) Then Mydoc.Dispose()
+            If Not IsNothing(docLock) Then docLock.Dispose()
             Locked = False
         End Try
 
@@ -93,7 +93,7 @@ Public Class RasterManager
         Loop
         Locked = True
 
-        Dim Mydoc As DocumentLock = Nothing
+        Dim docLock As DocumentLock = Nothing
         Try
 
             Dim Doc As Document
@@ -103,7 +103,7 @@ Public Class RasterManager
                 Doc = oDoc
             End If
 
-            Mydoc = Doc.LockDocument()
+            docLock = Doc.LockDocument()
             Dim Db As Database = Doc.Database
             Dim ts As Transaction = Db.TransactionManager.StartTransaction
             Using ts
@@ -130,7 +130,7 @@ Public Class RasterManager
             ' A failed read is not an absent raster, so the error goes on to the caller.
             Throw
         Finally
-            If Not IsNothing(Mydoc) Then Mydoc.Dispose()
+            If Not IsNothing(docLock) Then docLock.Dispose()
             Locked = False
         End Try
 
@@ -154,7 +154,7 @@ Public Class RasterManager
                 Doc = oDoc
             End If
 
-            Using Mydoc As DocumentLock = Doc.LockDocument()
+            Using docLock As DocumentLock = Doc.LockDocument()
 
                 Dim db As Database = doc.Database
                 Dim btrId As ObjectId = SymbolUtilityServices.GetBlockModelSpaceId(db)

@@ -61,16 +61,14 @@ Public Class TileMatrix
     End Function
 
     Private Function distancia2(ByVal lon1 As Double, ByVal lat1 As Double, ByVal lon2 As Double, ByVal lat2 As Double) As Double
-        Dim distance As Double = 0.0
         Dim gradosARad As Double = 0.01745329
         Dim radAGrados As Double = 57.29577951
 
         Dim theta As Double = lon1 - lon2
 
-        Dim dist As Double = Math.Sin(lat1 * gradosARad) * Math.Sin(lat2 * gradosARad) + Math.Cos(lat1 * gradosARad) * Math.Cos(lat2 * gradosARad) * Math.Cos(theta * gradosARad)
-        Dim angulo As Double = Math.Acos(dist) * radAGrados
-        distance = angulo * 111.302 * 1000
-        Return distance
+        Dim cosAngulo As Double = Math.Sin(lat1 * gradosARad) * Math.Sin(lat2 * gradosARad) + Math.Cos(lat1 * gradosARad) * Math.Cos(lat2 * gradosARad) * Math.Cos(theta * gradosARad)
+        Dim angulo As Double = Math.Acos(cosAngulo) * radAGrados
+        Return angulo * 111.302 * 1000
     End Function
 
     ''' <summary>

@@ -177,8 +177,7 @@ Friend Module ToolbarAndRibbonManager
                 For Each item As RibbonItem In aSource.Items
                     Dim aButton As RibbonButton = TryCast(item, RibbonButton)
                     If Not IsNothing(aButton) Then
-                        Dim cmdParams = aButton.CommandParameter
-                        Select Case cmdParams
+                        Select Case aButton.CommandParameter
                             Case "G-Irudia"
                                 aButton.Text = ConfigLoader.Config.Lang.getText4Key("ribbon.palette.Title")
                                 aButton.Description = ConfigLoader.Config.Lang.getText4Key("ribbon.palette.Description")
@@ -260,11 +259,10 @@ Friend Module ToolbarAndRibbonManager
                 aRibbonIdent.Size = RibbonItemSize.Standard
                 aRibbonIdent.CommandHandler = New MyCmdHandler()
                 aRibbonIdent.Name = ident.IdentNames(ConfigLoader.Config.ActLang)
-                CType(aRibbonIdent, RibbonButton).Orientation = System.Windows.Controls.Orientation.Horizontal
+                aRibbonIdent.Orientation = System.Windows.Controls.Orientation.Horizontal
                 aRibbonIdent.IsToolTipEnabled = False
                 aRibbonIdent.Tag = ident
-                Dim auxRibbonIdent As RibbonToggleButton = aRibbonIdent
-                aRow.Items.Add(auxRibbonIdent)
+                aRow.Items.Add(aRibbonIdent)
                 aRow.Items.Add(New RibbonRowBreak)
             Next
         End If
@@ -319,8 +317,7 @@ Friend Module ToolbarAndRibbonManager
             If Not aplyingChanges Then
                 Dim aRibbonToggleButton As RibbonToggleButton = TryCast(parameter, RibbonToggleButton)
                 ' Toggles are tested before plain buttons because a RibbonToggleButton is also a
-                ' RibbonButton (see the cast in AddIdentifyInfos). A toggle that ends up unchecked
-                ' clears the active identification.
+                ' RibbonButton. A toggle that ends up unchecked clears the active identification.
                 If Not IsNothing(aRibbonToggleButton) Then
                     If aRibbonToggleButton.IsChecked Then
                         _identControl.ActivateInfo(CType(aRibbonToggleButton.Tag, IdentifyInfo))

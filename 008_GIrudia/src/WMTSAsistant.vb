@@ -17,12 +17,12 @@ Public Class WMTSAsistant
     End Sub
 
     Private Sub Asistant_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' mid keeps the lowest WMTS service id. Int32.MaxValue means no WMTS service was found.
-        Dim mid As Integer = System.Int32.MaxValue
+        ' MinId keeps the lowest WMTS service id. Int32.MaxValue means no WMTS service was found.
+        Dim MinId As Integer = System.Int32.MaxValue
         For i As Integer = 1 To ConfigLoader.Config.Services.Count
             If ConfigLoader.Config.Services.Item(i).Type = MapType.WMTS Then
-                If ConfigLoader.Config.Services.Item(i).id < mid Then
-                    mid = ConfigLoader.Config.Services.Item(i).id
+                If ConfigLoader.Config.Services.Item(i).id < MinId Then
+                    MinId = ConfigLoader.Config.Services.Item(i).id
                 End If
                 cbWMTS.Items.Add(ConfigLoader.Config.Services.Item(i).URL)
                 If ConfigLoader.Config.Services.Item(i).id = ConfigLoader.Config.ActServiceID Then
@@ -33,10 +33,10 @@ Public Class WMTSAsistant
         If ConfigLoader.Config.Services.ItemById(ConfigLoader.Config.ActServiceID).Type = OGCMaps.MapType.WMTS Then
             loadInfo(ConfigLoader.Config.getConnection(ConfigLoader.Config.ActServiceID, OGCMaps.MapType.WMTS))
         Else
-            If mid < System.Int32.MaxValue Then
+            If MinId < System.Int32.MaxValue Then
                 ' This falls back to the first listed URL when the active service is not WMTS.
                 Me.cbWMTS.Text = cbWMTS.Items(0).ToString
-                loadInfo(ConfigLoader.Config.getConnection(mid, OGCMaps.MapType.WMTS))
+                loadInfo(ConfigLoader.Config.getConnection(MinId, OGCMaps.MapType.WMTS))
             End If
         End If
         Me.Text = ConfigLoader.Config.Lang.getText4Key("Asistant")
@@ -81,17 +81,17 @@ Public Class WMTSAsistant
     End Sub
 
     Private Sub btnConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConnect.Click
-        ' prs stays Nothing when the global proxy is off, so the checkbox only matters when a
+        ' Proxy stays Nothing when the global proxy is off, so the checkbox only matters when a
         ' proxy is configured.
-        Dim prs As OgcConnector.ProxySettings = Nothing
+        Dim Proxy As OgcConnector.ProxySettings = Nothing
         If ConfigLoader.Config.UseProxy Then
-            prs = New OgcConnector.ProxySettings
-            prs.Enable = cbProxy.Checked
-            prs.Server = ConfigLoader.Config.ProxyServer
-            prs.Port = ConfigLoader.Config.ProxyPort
-            prs.User = ConfigLoader.Config.ProxyUser
-            prs.Pass = ConfigLoader.Config.ProxyPwd
-            prs.BypassList = ""
+            Proxy = New OgcConnector.ProxySettings
+            Proxy.Enable = cbProxy.Checked
+            Proxy.Server = ConfigLoader.Config.ProxyServer
+            Proxy.Port = ConfigLoader.Config.ProxyPort
+            Proxy.User = ConfigLoader.Config.ProxyUser
+            Proxy.Pass = ConfigLoader.Config.ProxyPwd
+            Proxy.BypassList = ""
         End If
         ' Next and entering tab 2 both call this handler, so this check skips a repeat download.
         ' It fires only when the typed text equals the lowercased stored URL.
@@ -101,7 +101,7 @@ Public Class WMTSAsistant
             End If
         End If
         Try
-            CurConn = ConfigLoader.Config.WMTSConnections.getConnectionByURL(cbWMTS.Text, True, prs)
+            CurConn = ConfigLoader.Config.WMTSConnections.getConnectionByURL(cbWMTS.Text, True, Proxy)
         Catch ex As Exception
             CurConn = Nothing
             MsgBox(ConfigLoader.Config.Lang.getText4Key("Asistant.ERROR.ConnectionError"), MsgBoxStyle.Exclamation, ConfigLoader.Config.AppName)

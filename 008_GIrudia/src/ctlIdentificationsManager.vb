@@ -47,10 +47,10 @@ Public Class ctlIdentificationsManager
             ' With no URL configured, the list stays empty and no buttons are made. Any load error
             ' is swallowed.
             If Not String.IsNullOrEmpty(Config.IdentificationsConfigURL) Then
-                Dim m_doc As XPathDocument = LoadXML(Config.IdentificationsConfigURL)
+                Dim doc As XPathDocument = LoadXML(Config.IdentificationsConfigURL)
                 Dim nav As XPathNavigator
                 ' Create a navigator to query with XPath.
-                nav = m_doc.CreateNavigator()
+                nav = doc.CreateNavigator()
                 nav.MoveToRoot()
                 Dim nIterator As XPathNodeIterator
                 nIterator = nav.Select("/identificationsconfiguration/identification")
@@ -285,7 +285,7 @@ Public Class ctlIdentificationsManager
             gFI.Query_Layers.Add("~")
 
             ' The bounding box is looked up by the lower-cased connection URL in the active SRID.
-            Dim exWMSResponse As New ExtensionPeticion(Config.WMSConnections.getBoundingBoxByURL(Connection.Url.ToLower, CStr(ActSRID), Nothing), ActSRID)
+            Dim viewExtent As New ExtensionPeticion(Config.WMSConnections.getBoundingBoxByURL(Connection.Url.ToLower, CStr(ActSRID), Nothing), ActSRID)
 
             ' SCREENSIZE is the viewport size in pixels. Sending it as the request size lets X_Pix
             ' and Y_Pix map onto the same bounding box.
@@ -293,10 +293,10 @@ Public Class ctlIdentificationsManager
             gFI.Height = CInt(acadWindowSize.Y)
             gFI.Width = CInt(acadWindowSize.X)
             gFI.Feature_Count = 1
-            gFI.BBox.MinX = exWMSResponse.Box.XMin
-            gFI.BBox.MinY = exWMSResponse.Box.YMin
-            gFI.BBox.MaxX = exWMSResponse.Box.XMax
-            gFI.BBox.MaxY = exWMSResponse.Box.YMax
+            gFI.BBox.MinX = viewExtent.Box.XMin
+            gFI.BBox.MinY = viewExtent.Box.YMin
+            gFI.BBox.MaxX = viewExtent.Box.XMax
+            gFI.BBox.MaxY = viewExtent.Box.YMax
             If ActMap.[GetType] Is GetType(OGCMaps.WMTS) Then
                 gFI.BBox.SRS = TryCast(ActMap, OGCMaps.WMTS).tileSource.Schema.Srs
                 ' Keeps only the text after the last colon, so "urn:ogc:def:crs:EPSG::3857"
@@ -308,10 +308,10 @@ Public Class ctlIdentificationsManager
             ' Converts the drawing X to a pixel column, scaled by the screen width. Example: box X
             ' 0..1000, width 800, X 250 gives column 200. A zero-width box gives Infinity, so CInt
             ' throws and the QueryError message is shown.
-            gFI.X_Pix = CInt((LocationX - exWMSResponse.Box.XMin) * (acadWindowSize.X / (exWMSResponse.Box.XMax - exWMSResponse.Box.XMin)))
+            gFI.X_Pix = CInt((LocationX - viewExtent.Box.XMin) * (acadWindowSize.X / (viewExtent.Box.XMax - viewExtent.Box.XMin)))
             ' Pixel rows count downward from YMax, so Y is flipped. Example: box Y 0..500, height
             ' 400, Y 125 gives row (500-125)*400/500 = 300.
-            gFI.Y_Pix = CInt((exWMSResponse.Box.YMax - LocationY) * (acadWindowSize.Y / (exWMSResponse.Box.YMax - exWMSResponse.Box.YMin)))
+            gFI.Y_Pix = CInt((viewExtent.Box.YMax - LocationY) * (acadWindowSize.Y / (viewExtent.Box.YMax - viewExtent.Box.YMin)))
 
             ' Empty entries are kept, so "a,,b" yields three layer names.
             Dim ident_Layers As String() = IdentLayers.Split({","}, StringSplitOptions.None)
@@ -412,7 +412,7 @@ Public Class ctlIdentificationsManager
         chkNewWindow.Enabled = True
         pnlAvailableIdentifications.Enabled = True
         ' Escape is queued to the command line to end a pending point prompt.
-        If gettingPoint Then Application.DocumentManager.MdiActiveDocument.SendStringToExecute(ChrW(27), False, True, False)
+        If gettingPoint Then Application.DocumentManager.MdiActiveDocument.SendStringToExecute(ChrW(Keys.Escape), False, True, False)
         CloseAllInfoWindows()
         RaiseEvent IdentificationCancelled()
     End Sub

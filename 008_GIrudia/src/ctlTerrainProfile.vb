@@ -42,7 +42,7 @@ Public Class ctlTerrainProfile
 
     Public Sub CancelProfile()
         ' An Escape ends a pick under way.
-        If picking Then Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute(ChrW(27), False, True, False)
+        If picking Then Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute(ChrW(Keys.Escape), False, True, False)
         picking = False
     End Sub
 

@@ -12,7 +12,7 @@ Public Class featureInfoResponse
     Public Event IdentFinished(ByVal sender As featureInfoResponse)
 
     Private DSInfo As DataSet = New DataSet
-    Private TList As String()
+    Private TableTitles As String()
     Private pgFI As getFeatureInfo
     Private pLayers As List(Of String)
     Private pUseProxy As Boolean
@@ -27,7 +27,6 @@ Public Class featureInfoResponse
     End Sub
 
     Private OutF As String
-    Private Info_Format As String
     Public Sub New(ByVal gFI As getFeatureInfo, ByVal Layers As List(Of String), ByVal UseProxy As Boolean)
 
         ' This call is required by the designer.
@@ -51,7 +50,6 @@ Public Class featureInfoResponse
         ' The file name has no extension yet. It gets one from the response content type once the
         ' download succeeds.
         OutF = Config.TempPath & "gfi" & Guid.NewGuid.ToString
-        Info_Format = pgFI.Info_Format
 
         If pgFI.Info_Format = "text/xml" Then
             '---FeatureInfo en xml
@@ -110,11 +108,11 @@ Public Class featureInfoResponse
 
                 '----Procesamos el documento
                 If DocXML.ChildNodes(DocXML.ChildNodes.Count - 1).ChildNodes.Count > 0 Then
-                    ' TList grows in step with DSInfo.Tables, so title N always belongs to table
-                    ' N. Layers that return no features get neither a title nor a table, so this
+                    ' TableTitles grows in step with DSInfo.Tables, so title N always belongs to
+                    ' table N. Layers that return no features get neither a title nor a table, so this
                     ' index is not the pLayers index.
-                    ReDim Preserve TList(DSInfo.Tables.Count)
-                    TList(DSInfo.Tables.Count) = If(TypeOf Config.ActMap Is WMS, DirectCast(Config.ActMap, WMS).Layers.GetTitle4LayerName(pLayers.Item(i)), pLayers.Item(i))
+                    ReDim Preserve TableTitles(DSInfo.Tables.Count)
+                    TableTitles(DSInfo.Tables.Count) = If(TypeOf Config.ActMap Is WMS, DirectCast(Config.ActMap, WMS).Layers.GetTitle4LayerName(pLayers.Item(i)), pLayers.Item(i))
                     ' Columns come from the first feature only. addTableRow fills values by
                     ' position, so every feature must carry the same visible attributes in the
                     ' same order.
@@ -220,7 +218,7 @@ Finished:
             dgInfo.DataMember = DSInfo.Tables(0).TableName
             lbAct.Text = 1
             lbTot.Text = DSInfo.Tables.Count
-            tbTableName.Text = TList(CInt(lbAct.Text) - 1)
+            tbTableName.Text = TableTitles(CInt(lbAct.Text) - 1)
             ReviewActives()
         Else
             wb.Visible = True
@@ -247,17 +245,17 @@ Finished:
     End Function
 
     Private Sub addTableRow(ByVal node As XmlNode, ByVal DataTable As DataTable)
-        ' v has one slot per column. Hidden attributes are skipped so that i2 stays aligned with
-        ' the columns.
-        Dim v(DataTable.Columns.Count - 1) As String
-        Dim i2 As Integer = 0
+        ' values has one slot per column. Hidden attributes are skipped so that colIndex stays
+        ' aligned with the columns.
+        Dim values(DataTable.Columns.Count - 1) As String
+        Dim colIndex As Integer = 0
         For i = 0 To node.Attributes.Count - 1
             If Not isHiddenField(node.Attributes.Item(i).Name) Then
-                v(i2) = node.Attributes.Item(i).Value
-                i2 = i2 + 1
+                values(colIndex) = node.Attributes.Item(i).Value
+                colIndex = colIndex + 1
             End If
         Next
-        DataTable.Rows.Add(v)
+        DataTable.Rows.Add(values)
     End Sub
 
     Private Function isHiddenField(ByVal fieldname As String) As Boolean
@@ -289,14 +287,14 @@ Finished:
         ' which keeps it within 1 to lbTot.
         lbAct.Text -= 1
         dgInfo.DataMember = DSInfo.Tables(CInt(lbAct.Text - 1)).TableName
-        tbTableName.Text = TList(CInt(lbAct.Text) - 1)
+        tbTableName.Text = TableTitles(CInt(lbAct.Text) - 1)
         ReviewActives()
     End Sub
 
     Private Sub btNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btNext.Click
         lbAct.Text += 1
         dgInfo.DataMember = DSInfo.Tables(CInt(lbAct.Text - 1)).TableName
-        tbTableName.Text = TList(CInt(lbAct.Text) - 1)
+        tbTableName.Text = TableTitles(CInt(lbAct.Text) - 1)
         ReviewActives()
 
     End Sub

@@ -223,9 +223,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             var named = new DBDictionary();
             Add(named);
             NamedObjectsDictionaryId = named.ObjectId;
-            var paperViewport = new Viewport();
-            Add(paperViewport);
-            PaperSpaceVportId = paperViewport.ObjectId;
             CurrentViewport = new Viewport();
             Add(CurrentViewport);
         }
@@ -239,7 +236,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         public ObjectId BlockTableId { get; }
         internal ObjectId NamedObjectsDictionaryId { get; }
-        public ObjectId PaperSpaceVportId { get; }
         public TransactionManager TransactionManager { get; internal set; }
     }
 
@@ -266,11 +262,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         public static ObjectId GetBlockModelSpaceId(Database db)
             => ((BlockTable)db.BlockTableId.Target)[BlockTableRecord.ModelSpace];
-    }
-
-    public abstract class HostApplicationServices
-    {
-        public static Database WorkingDatabase => ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument?.Database;
     }
 
     /// <summary>The stand-in has only model space: the current layout is always "Model".</summary>

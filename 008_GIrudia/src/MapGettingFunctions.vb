@@ -74,12 +74,12 @@ Public Class MapGettingFunctions
             Case OGCMaps.MapType.WMTS
                 Dim Source As BruTile.ITileSource = CType(Config.ActMap, OGCMaps.WMTS).tileSource
                 Dim Level As Integer = WMTSLevel(Source.Schema, Resolution)
-                Dim M As BruTile.Wmts.WmtsTileMatrix = Source.Schema.Matrices(Level)
-                Dim SpanX As Double = M.TileWidth * M.Resolution
-                Dim SpanY As Double = M.TileHeight * M.Resolution
+                Dim M As BruTile.Resolution = Source.Schema.Resolutions(Level)
+                Dim SpanX As Double = M.TileWidth * M.UnitsPerPixel
+                Dim SpanY As Double = M.TileHeight * M.UnitsPerPixel
                 For Col As Long = Math.Max(0, Math.Floor((Box.XMin - M.Left) / SpanX)) To Math.Min(M.MatrixWidth - 1, Math.Floor((Box.XMax - M.Left) / SpanX))
                     For Row As Long = Math.Max(0, Math.Floor((M.Top - Box.YMax) / SpanY)) To Math.Min(M.MatrixHeight - 1, Math.Floor((M.Top - Box.YMin) / SpanY))
-                        Fetch(Source.GetUrl(Level, Col, Row), MapCachePath() & Level & "_" & Col & "_" & Row & "." & Source.Schema.Format.Substring(Source.Schema.Format.IndexOf("/") + 1), Source.Schema.Format.EndsWith("png"), M.Left + Col * SpanX, M.Top - (Row + 1) * SpanY, M.Left + (Col + 1) * SpanX, M.Top - Row * SpanY)
+                        Fetch(CType(Source, BruTile.Web.HttpTileSource).GetUri(New BruTile.TileInfo With {.Index = New BruTile.TileIndex(Col, Row, Level)}).AbsoluteUri, MapCachePath() & Level & "_" & Col & "_" & Row & "." & Source.Schema.Format.Substring(Source.Schema.Format.IndexOf("/") + 1), Source.Schema.Format.EndsWith("png"), M.Left + Col * SpanX, M.Top - (Row + 1) * SpanY, M.Left + (Col + 1) * SpanX, M.Top - Row * SpanY)
                     Next
                 Next
             Case Else
@@ -124,12 +124,12 @@ Public Class MapGettingFunctions
     End Function
 
     ''' <summary>
-    ''' The level (index into Schema.Matrices) whose resolution is nearest the view's, by ratio.
+    ''' The level (key of Schema.Resolutions) whose resolution is nearest the view's, by ratio.
     ''' </summary>
-    Public Shared Function WMTSLevel(Schema As BruTile.Wmts.WmtsTileSchema, Resolution As Double) As Integer
+    Public Shared Function WMTSLevel(Schema As BruTile.ITileSchema, Resolution As Double) As Integer
         Dim Level As Integer = 0
-        For i As Integer = 1 To Schema.Matrices.Count - 1
-            If Math.Abs(Math.Log(Schema.Matrices(i).Resolution / Resolution)) < Math.Abs(Math.Log(Schema.Matrices(Level).Resolution / Resolution)) Then Level = i
+        For i As Integer = 1 To Schema.Resolutions.Count - 1
+            If Math.Abs(Math.Log(Schema.Resolutions(i).UnitsPerPixel / Resolution)) < Math.Abs(Math.Log(Schema.Resolutions(Level).UnitsPerPixel / Resolution)) Then Level = i
         Next
         Return Level
     End Function

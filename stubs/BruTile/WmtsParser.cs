@@ -14,9 +14,51 @@ namespace BruTile
     {
         /// <summary>The layer's identifier.</summary>
         string Name { get; }
-        Wmts.WmtsTileSchema Schema { get; }
-        /// <summary>URL of the tile at (col, row) of Schema.Matrices[level].</summary>
-        string GetUrl(int level, long col, long row);
+        ITileSchema Schema { get; }
+    }
+
+    public interface ITileSchema
+    {
+        string Name { get; }
+        string Srs { get; }
+        string Format { get; }
+        Extent Extent { get; }
+        /// <summary>The tile matrices by level.</summary>
+        IDictionary<int, Resolution> Resolutions { get; }
+    }
+
+    public struct Resolution
+    {
+        public Resolution(int level, double unitsPerPixel, int tileWidth = 256, int tileHeight = 256, double left = 0, double top = 0,
+            long matrixWidth = 0, long matrixHeight = 0, double scaledenominator = 0)
+        {
+            Level = level; UnitsPerPixel = unitsPerPixel; TileWidth = tileWidth; TileHeight = tileHeight; Left = left; Top = top;
+            MatrixWidth = matrixWidth; MatrixHeight = matrixHeight; ScaleDenominator = scaledenominator;
+        }
+
+        public int Level { get; }
+        /// <summary>CRS units per pixel: ScaleDenominator * 0.00028 / meters per unit.</summary>
+        public double UnitsPerPixel { get; }
+        public double ScaleDenominator { get; }
+        public double Left { get; }
+        public double Top { get; }
+        public int TileWidth { get; }
+        public int TileHeight { get; }
+        public long MatrixWidth { get; }
+        public long MatrixHeight { get; }
+    }
+
+    public struct TileIndex
+    {
+        public TileIndex(int col, int row, int level) { Col = col; Row = row; Level = level; }
+        public int Col { get; }
+        public int Row { get; }
+        public int Level { get; }
+    }
+
+    public class TileInfo
+    {
+        public TileIndex Index { get; set; }
     }
 
     public class Extent
@@ -29,23 +71,43 @@ namespace BruTile
     }
 }
 
+namespace BruTile.Web
+{
+    public class HttpTileSource : ITileSource
+    {
+        readonly string _style, _template, _kvpUrl;
+
+        public HttpTileSource(string name, string style, Wmts.WmtsTileSchema schema, string template, string kvpUrl)
+        {
+            Name = name; _style = style; Schema = schema; _template = template; _kvpUrl = kvpUrl;
+        }
+
+        public string Name { get; }
+        public ITileSchema Schema { get; }
+
+        public Uri GetUri(TileInfo tileInfo)
+        {
+            var matrix = ((Wmts.WmtsTileSchema)Schema).MatrixIds[tileInfo.Index.Level];
+            var row = tileInfo.Index.Row;
+            var col = tileInfo.Index.Col;
+            if (_template != null)
+                return new Uri(_template.Replace("{TileMatrixSet}", Schema.Name).Replace("{TileMatrix}", matrix)
+                    .Replace("{TileRow}", row.ToString()).Replace("{TileCol}", col.ToString()).Replace("{Style}", _style));
+            var separator = _kvpUrl.EndsWith("?") || _kvpUrl.EndsWith("&") ? "" : _kvpUrl.Contains("?") ? "&" : "?";
+            return new Uri(_kvpUrl + separator + "SERVICE=WMTS&REQUEST=GetTile&VERSION=1.0.0&LAYER=" + Uri.EscapeDataString(Name)
+                + "&STYLE=" + Uri.EscapeDataString(_style) + "&TILEMATRIXSET=" + Uri.EscapeDataString(Schema.Name)
+                + "&TILEMATRIX=" + Uri.EscapeDataString(matrix) + "&TILEROW=" + row + "&TILECOL=" + col
+                + "&FORMAT=" + Uri.EscapeDataString(Schema.Format));
+        }
+    }
+}
+
 namespace BruTile.Wmts
 {
     /// <summary>Natural: coordinates are read as written, first X then Y.</summary>
     public enum BoundingBoxAxisOrderInterpretation { Natural }
 
-    public class WmtsTileMatrix
-    {
-        public string Identifier;
-        public double ScaleDenominator;
-        /// <summary>CRS units per pixel: ScaleDenominator * 0.00028 / meters per unit.</summary>
-        public double Resolution;
-        public double Left, Top;
-        public int TileWidth, TileHeight;
-        public long MatrixWidth, MatrixHeight;
-    }
-
-    public class WmtsTileSchema
+    public class WmtsTileSchema : ITileSchema
     {
         /// <summary>The tile matrix set's identifier.</summary>
         public string Name { get; set; }
@@ -53,34 +115,10 @@ namespace BruTile.Wmts
         public string Srs { get; set; }
         public string Format { get; set; }
         public Extent Extent { get; set; }
-        /// <summary>The set's tile matrices in document order (usually coarsest first); a level is an index here.</summary>
-        public List<WmtsTileMatrix> Matrices { get; } = new List<WmtsTileMatrix>();
-    }
-
-    public class WmtsTileSource : ITileSource
-    {
-        readonly string _style, _template, _kvpUrl;
-
-        public WmtsTileSource(string name, string style, WmtsTileSchema schema, string template, string kvpUrl)
-        {
-            Name = name; _style = style; Schema = schema; _template = template; _kvpUrl = kvpUrl;
-        }
-
-        public string Name { get; }
-        public WmtsTileSchema Schema { get; }
-
-        public string GetUrl(int level, long col, long row)
-        {
-            var matrix = Schema.Matrices[level].Identifier;
-            if (_template != null)
-                return _template.Replace("{TileMatrixSet}", Schema.Name).Replace("{TileMatrix}", matrix)
-                    .Replace("{TileRow}", row.ToString()).Replace("{TileCol}", col.ToString()).Replace("{Style}", _style);
-            var separator = _kvpUrl.EndsWith("?") || _kvpUrl.EndsWith("&") ? "" : _kvpUrl.Contains("?") ? "&" : "?";
-            return _kvpUrl + separator + "SERVICE=WMTS&REQUEST=GetTile&VERSION=1.0.0&LAYER=" + Uri.EscapeDataString(Name)
-                + "&STYLE=" + Uri.EscapeDataString(_style) + "&TILEMATRIXSET=" + Uri.EscapeDataString(Schema.Name)
-                + "&TILEMATRIX=" + Uri.EscapeDataString(matrix) + "&TILEROW=" + row + "&TILECOL=" + col
-                + "&FORMAT=" + Uri.EscapeDataString(Schema.Format);
-        }
+        /// <summary>The set's tile matrices in document order (usually coarsest first), levels from 0.</summary>
+        public IDictionary<int, Resolution> Resolutions { get; } = new Dictionary<int, Resolution>();
+        /// <summary>Each level's tile matrix identifier, for tile requests.</summary>
+        internal List<string> MatrixIds { get; } = new List<string>();
     }
 
     public static class WmtsParser
@@ -109,7 +147,7 @@ namespace BruTile.Wmts
                             .Where(r => (string)r.Attribute("resourceType") == "tile" && (string)r.Attribute("format") == format)
                             .Select(r => (string)r.Attribute("template")).FirstOrDefault();
                         var schema = ReadSchema(sets[link.Element(W + "TileMatrixSet").Value], layer, format);
-                        sources.Add(new WmtsTileSource(name, styleName, schema, template, kvpUrl));
+                        sources.Add(new Web.HttpTileSource(name, styleName, schema, template, kvpUrl));
                     }
             }
             return sources;
@@ -125,13 +163,11 @@ namespace BruTile.Wmts
             {
                 var topLeft = Numbers(m.Element(W + "TopLeftCorner").Value);
                 var scale = Number(m.Element(W + "ScaleDenominator").Value);
-                schema.Matrices.Add(new WmtsTileMatrix
-                {
-                    Identifier = m.Element(O + "Identifier").Value, ScaleDenominator = scale, Resolution = scale * 0.00028 / metersPerUnit,
-                    Left = topLeft[0], Top = topLeft[1],
-                    TileWidth = (int)Number(m.Element(W + "TileWidth").Value), TileHeight = (int)Number(m.Element(W + "TileHeight").Value),
-                    MatrixWidth = (long)Number(m.Element(W + "MatrixWidth").Value), MatrixHeight = (long)Number(m.Element(W + "MatrixHeight").Value)
-                });
+                var level = schema.MatrixIds.Count;
+                schema.MatrixIds.Add(m.Element(O + "Identifier").Value);
+                schema.Resolutions.Add(level, new Resolution(level, scale * 0.00028 / metersPerUnit,
+                    (int)Number(m.Element(W + "TileWidth").Value), (int)Number(m.Element(W + "TileHeight").Value), topLeft[0], topLeft[1],
+                    (long)Number(m.Element(W + "MatrixWidth").Value), (long)Number(m.Element(W + "MatrixHeight").Value), scale));
             }
             // The layer's own box in the set's CRS, else the set's box, else the coarsest matrix's cover.
             var box = layer.Elements(O + "BoundingBox").FirstOrDefault(b => ((string)b.Attribute("crs") ?? "").Trim() == schema.Srs) ?? set.Element(O + "BoundingBox");
@@ -143,8 +179,8 @@ namespace BruTile.Wmts
             }
             else
             {
-                var m = schema.Matrices[0];
-                schema.Extent = new Extent(m.Left, m.Top - m.MatrixHeight * m.TileHeight * m.Resolution, m.Left + m.MatrixWidth * m.TileWidth * m.Resolution, m.Top);
+                var m = schema.Resolutions[0];
+                schema.Extent = new Extent(m.Left, m.Top - m.MatrixHeight * m.TileHeight * m.UnitsPerPixel, m.Left + m.MatrixWidth * m.TileWidth * m.UnitsPerPixel, m.Top);
             }
             return schema;
         }

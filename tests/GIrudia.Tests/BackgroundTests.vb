@@ -129,7 +129,7 @@ Public Class BackgroundTests
     Public Sub WMTSLevel_IsTheNearestResolution(Resolution As Double, Level As Integer)
         Dim schema As New BruTile.Wmts.WmtsTileSchema
         For i As Integer = 0 To 5
-            schema.Matrices.Add(New BruTile.Wmts.WmtsTileMatrix With {.Resolution = 234.375 / 2 ^ i})
+            schema.Resolutions.Add(i, New BruTile.Resolution(i, 234.375 / 2 ^ i))
         Next
         Assert.Equal(Level, MapGettingFunctions.WMTSLevel(schema, Resolution))
     End Sub

@@ -43,11 +43,16 @@ Public Class ConnectionsTests
     Public Sub Tile_Urls_From_Template_Or_Key_Value_Pairs()
         Dim sources = New WMTSServiceInfo(WmtsFile, Nothing).TileSources.Where(Function(s) s.Schema.Name = "EPSG25830").ToList
         Dim png = sources.Single(Function(s) s.Schema.Format = "image/png")
-        Assert.Equal(117.1875, png.Schema.Matrices(1).Resolution, 6)
-        Assert.Equal("http://127.0.0.1:8480/cgi-bin/mapcache/wmts/1.0.0/demo/default/EPSG25830/1/0/1.png", png.GetUrl(1, 1, 0))
+        Assert.Equal(117.1875, png.Schema.Resolutions(1).UnitsPerPixel, 6)
+        Assert.Equal("http://127.0.0.1:8480/cgi-bin/mapcache/wmts/1.0.0/demo/default/EPSG25830/1/0/1.png", TileUrl(png))
         Assert.Equal("http://127.0.0.1:8480/cgi-bin/mapcache/wmts?SERVICE=WMTS&REQUEST=GetTile&VERSION=1.0.0&LAYER=demo&STYLE=default&TILEMATRIXSET=EPSG25830&TILEMATRIX=1&TILEROW=0&TILECOL=1&FORMAT=image%2Fjpeg",
-                     sources.Single(Function(s) s.Schema.Format = "image/jpeg").GetUrl(1, 1, 0))
+                     TileUrl(sources.Single(Function(s) s.Schema.Format = "image/jpeg")))
     End Sub
+
+    ''' <summary>The address of the tile at column 1, row 0 of level 1.</summary>
+    Private Shared Function TileUrl(Source As BruTile.ITileSource) As String
+        Return CType(Source, BruTile.Web.HttpTileSource).GetUri(New BruTile.TileInfo With {.Index = New BruTile.TileIndex(1, 0, 1)}).AbsoluteUri
+    End Function
 
     ''' <summary>The EPSG:4326 service box of the capabilities, served on a free port of this machine.</summary>
     Private Shared Function ServiceBox(Capabilities As String) As BoundingBox

@@ -59,7 +59,7 @@ static class Program
     static string DefaultPlugin()
     {
         string dir = AppDomain.CurrentDomain.BaseDirectory;
-        var candidates = new[] { "GIrudia.dll", "G_Irudia.dll", "../../../../../008_GIrudia/src/bin/Debug/net48/GIrudia.dll" }
+        var candidates = new[] { "GIrudia.dll", "G_Irudia.dll", "../../../../../src/GIrudia/bin/Debug/net48/GIrudia.dll" }
             .Select(name => Path.GetFullPath(Path.Combine(dir, name)));
         return candidates.FirstOrDefault(File.Exists) ?? candidates.Last();
     }

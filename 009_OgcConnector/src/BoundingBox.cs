@@ -6,7 +6,7 @@ using OgcConnector;
 namespace OgcConnector
 {
     /// <summary>
-    /// The bounding box of an OgcLayer.
+    /// The bounding box of a Layer.
     /// </summary>
     public class BoundingBox
     {
@@ -171,7 +171,7 @@ namespace OgcConnector
         /// Initialises a new instance of the BoundingBox class with a bounding box string and SRS
         /// </summary>
         /// <param name="s">The bounding box string.</param>
-        /// <param name="SRS">The SRS value</param>
+        /// <param name="srs">The SRS value</param>
         public BoundingBox(string s, string srs) : this(s)
         {
             SRS = srs;
@@ -198,7 +198,7 @@ namespace OgcConnector
         /// <param name="miny">The minimum y coordinate.</param>
         /// <param name="maxx">The maximum x coordinate.</param>
         /// <param name="maxy">The maximum y coordinate.</param>
-        /// <param name="SRS">The SRS value.</param>
+        /// <param name="srs">The SRS value.</param>
         public BoundingBox(double minx, double miny, double maxx, double maxy, string srs) : this(minx, miny, maxx, maxy)
         {
             SRS = srs;
@@ -255,8 +255,8 @@ namespace OgcConnector
         {
             double width = Width;
             double height = Height;
-            double newWidth;
-            double newHeight;
+            double newHalfHeight;
+            double newHalfWidth;
             double newCentreX;
             double newCentreY;
 
@@ -264,27 +264,26 @@ namespace OgcConnector
             if (IsNull || width == 0 || height == 0 || newAspectRatio <= 0)
                 return;
 
-            // newHeight holds half the new X extent and newWidth half the new Y extent, as applied
-            // below. The box only grows. For a 20×10 box and ratio 1, the result is 20×20 about
-            // the same centre.
+            // The box only grows. For a 20×10 box and ratio 1, the result is 20×20 about the same
+            // centre.
             if (width / height > newAspectRatio)
             {
-                newHeight = width * 0.5;
-                newWidth = newHeight / newAspectRatio;
+                newHalfWidth = width * 0.5;
+                newHalfHeight = newHalfWidth / newAspectRatio;
             }
             else
             {
-                newWidth = height * 0.5;
-                newHeight = newWidth * newAspectRatio;
+                newHalfHeight = height * 0.5;
+                newHalfWidth = newHalfHeight * newAspectRatio;
             }
 
             newCentreX = (MinX + MaxX) * 0.5;
             newCentreY = (MinY + MaxY) * 0.5;
             
-            MinX = newCentreX - newHeight;
-            MinY = newCentreY - newWidth;
-            MaxX = newCentreX + newHeight;
-            MaxY = newCentreY + newWidth;
+            MinX = newCentreX - newHalfWidth;
+            MinY = newCentreY - newHalfHeight;
+            MaxX = newCentreX + newHalfWidth;
+            MaxY = newCentreY + newHalfHeight;
         }
 
         /// <summary>

@@ -22,7 +22,7 @@ namespace OgcConnector.Capabilities
         public Dictionary<OperationName, Operation> Operations = new Dictionary<OperationName, Operation>();
 
         /// <summary>
-        /// Reads a WmsServerRequest from reader.
+        /// Reads a Request from reader.
         /// </summary>
         /// <param name="reader">OgcXmlReader to read from.</param>
         /// <returns>Read request object.</returns>

@@ -154,11 +154,10 @@ namespace OgcConnector
             }
             else
             {
-                WebResponse var = wresult;
                 // Receive turns a ServiceExceptionReport body into OgcServerException carrying the
                 // server's message. Other unknown bodies raise OgcConnectorException. The generic
                 // error below is reached only when the body parses as capabilities.
-                this.Receive(var);
+                this.Receive(wresult);
                 throw new OgcConnectorException("The OGC server did not return a map image");
             }
 
@@ -186,8 +185,7 @@ namespace OgcConnector
             }
             else
             {
-                WebResponse var = wresult;
-                this.Receive(var);
+                this.Receive(wresult);
                 throw new OgcConnectorException("The OGC server did not return a map image");
             }
 
@@ -232,17 +230,17 @@ namespace OgcConnector
 
             try
             {
-                XmlTextReader response = new XmlTextReader(webResponse.GetResponseStream());
+                XmlTextReader reader = new XmlTextReader(webResponse.GetResponseStream());
                 // With no resolver, external DTDs and entities are not fetched while parsing.
-                response.XmlResolver = null;
+                reader.XmlResolver = null;
 
                 // Skips the declaration and whitespace to the root element, whose name picks the
                 // parser below.
-                response.MoveToContent();
-                switch (response.Name)
+                reader.MoveToContent();
+                switch (reader.Name)
                 {
                     case "ServiceExceptionReport":
-                        Exceptions.ServiceExceptionReport serviceExceptionReport = Exceptions.ServiceExceptionReport.ReadFrom(response);
+                        Exceptions.ServiceExceptionReport serviceExceptionReport = Exceptions.ServiceExceptionReport.ReadFrom(reader);
                         if (serviceExceptionReport.ServiceExceptions.Count > 0)
                         {
                             throw new Exceptions.OgcServerException(serviceExceptionReport);
@@ -255,11 +253,11 @@ namespace OgcConnector
                     case "WMT_MS_Capabilities":
                     case "WFS_Capabilities":
                     case "WMS_Capabilities":
-                        ogcResponse = OgcCapabilities.ReadFrom(response);
+                        ogcResponse = OgcCapabilities.ReadFrom(reader);
                         webResponse.Close();
                         break;
                     default:
-                        throw new OgcConnectorException("Unsupported response received from OGC server: " + response.Name);
+                        throw new OgcConnectorException("Unsupported response received from OGC server: " + reader.Name);
                 }
             }
             catch (System.Exception ex)

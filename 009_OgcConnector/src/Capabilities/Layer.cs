@@ -150,7 +150,7 @@ namespace OgcConnector.Capabilities
                                 case "ScaleHint":
                                     // A ScaleHint element replaces the whole object and discards
                                     // bounds set by earlier denominator elements.
-                                    layer.ScaleHint = global::ScaleHint.ReadFrom(reader);
+                                    layer.ScaleHint = ScaleHint.ReadFrom(reader);
                                     break;
 
                                 case "MinScaleDenominator":

@@ -219,7 +219,7 @@ Public Class GMain
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(fa)
     End Sub
     Private Sub mnuEdit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuEdit.Click
-        ' Only OGC and WMTS services open an editor. Any other type is reported as locked.
+        ' Only WMS and WMTS services open an editor. Any other type is reported as locked.
         If ConfigLoader.Config.Services.ItemById(ConfigLoader.Config.ActServiceID).Type = OGCMaps.MapType.WMS Then
             Dim fe As New MapEditor(ConfigLoader.Config.ActServiceID, ConfigLoader.Config.ActMapID)
             AddHandler fe.FormClosed, AddressOf MapChanged

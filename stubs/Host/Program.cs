@@ -55,7 +55,7 @@ static class Program
         return 0;
     }
 
-    /// <summary>The plug-in built beside the host, or 008's build output.</summary>
+    /// <summary>The plug-in built beside the host, or src/GIrudia's build output.</summary>
     static string DefaultPlugin()
     {
         string dir = AppDomain.CurrentDomain.BaseDirectory;

@@ -1,6 +1,6 @@
 Imports CSTransform
 
-' The LIDAR height request (008's LIDARControl) against the local elevation service.
+' The LIDAR height request (GIrudia's LIDARControl) against the local elevation service.
 Public Class LidarTests
     Const ServiceURL As String = "http://127.0.0.1:8480/cgi-bin/profile"
 

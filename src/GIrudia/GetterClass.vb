@@ -55,13 +55,13 @@ Public Class GetterClass
         CType(sender, WebClient).Dispose()
         If IsNothing(e.Error) Then
             'control to verify coherence
-            Dim isValid As Boolean = True
-            ' isValid is cleared only when the saved file opens as a bitmap. A missing or
+            Dim isInvalid As Boolean = True
+            ' isInvalid is cleared only when the saved file opens as a bitmap. A missing or
             ' unreadable file leaves it True and leads to a retry.
             Try
                 If File.Exists(SaveFile) Then
                     Using bM As New Bitmap(SaveFile)
-                        isValid = False
+                        isInvalid = False
                     End Using
                 End If
             Catch ex As Exception
@@ -76,7 +76,7 @@ Public Class GetterClass
 
             End Try
 
-            If isValid Then
+            If isInvalid Then
                 Retri += 1
                 If Retri < MaxRetris Then
                     'document PROBLEM

@@ -105,7 +105,6 @@ Public Class TileMatrix
         Dim ColIniTile, ColFinTile, RowIniTile, RowFinTile As Double
         Dim Archivos As New Collection
         Dim arrArchivos() As Tile
-        Dim rowIniMat, rowFinMat As Long
 
         'Calculo los tiles extremos
         ColIniTile = (XMin - TopLeftPointX) / tileSpanX
@@ -122,10 +121,7 @@ Public Class TileMatrix
 
         For columnas = ColIniTile To ColFinTile
 
-            rowIniMat = RowIniTile
-            rowFinMat = RowFinTile
-
-            For filas = rowIniMat To rowFinMat
+            For filas = RowIniTile To RowFinTile
 
                 UnTile = New Tile
 

@@ -7,7 +7,6 @@ Public Class WMTSAsistant
 #Region "Variables and properties"
     Public OwnerTab As GMain
 
-    Private UpdatingNodes As Boolean = False
     Private CurConn As OGCConnections.WMTSServiceInfo = Nothing
 #End Region
 

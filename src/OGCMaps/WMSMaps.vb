@@ -183,10 +183,10 @@ Public Class WMSMaps
     ''' The new id is one above the highest id; with ids -2, 1 and 3 it is 4. If only remote
     ''' (negative) ids exist it is 1.
     ''' </summary>
-    Public Function Add(Name As String, WMS As Integer, Transparent As Boolean, ImageFormat As String, SRS As String, MapMode As MapMode) As Integer
+    Public Function Add(Name As String, WMSNumber As Integer, Transparent As Boolean, ImageFormat As String, SRS As String, MapMode As MapMode) As Integer
         Dim NewWMS As New WMS(pService)
         NewWMS.Name = Name
-        NewWMS.WMSNumber = WMS
+        NewWMS.WMSNumber = WMSNumber
         NewWMS.Transparent = Transparent
         NewWMS.ImageFormat = ImageFormat
         NewWMS.SRS = SRS

@@ -30,16 +30,15 @@ namespace BruTile
     public struct Resolution
     {
         public Resolution(int level, double unitsPerPixel, int tileWidth = 256, int tileHeight = 256, double left = 0, double top = 0,
-            long matrixWidth = 0, long matrixHeight = 0, double scaledenominator = 0)
+            long matrixWidth = 0, long matrixHeight = 0)
         {
             Level = level; UnitsPerPixel = unitsPerPixel; TileWidth = tileWidth; TileHeight = tileHeight; Left = left; Top = top;
-            MatrixWidth = matrixWidth; MatrixHeight = matrixHeight; ScaleDenominator = scaledenominator;
+            MatrixWidth = matrixWidth; MatrixHeight = matrixHeight;
         }
 
         public int Level { get; }
         /// <summary>CRS units per pixel: ScaleDenominator * 0.00028 / meters per unit.</summary>
         public double UnitsPerPixel { get; }
-        public double ScaleDenominator { get; }
         public double Left { get; }
         public double Top { get; }
         public int TileWidth { get; }
@@ -167,7 +166,7 @@ namespace BruTile.Wmts
                 schema.MatrixIds.Add(m.Element(O + "Identifier").Value);
                 schema.Resolutions.Add(level, new Resolution(level, scale * 0.00028 / metersPerUnit,
                     (int)Number(m.Element(W + "TileWidth").Value), (int)Number(m.Element(W + "TileHeight").Value), topLeft[0], topLeft[1],
-                    (long)Number(m.Element(W + "MatrixWidth").Value), (long)Number(m.Element(W + "MatrixHeight").Value), scale));
+                    (long)Number(m.Element(W + "MatrixWidth").Value), (long)Number(m.Element(W + "MatrixHeight").Value)));
             }
             // The layer's own box in the set's CRS, else the set's box, else the coarsest matrix's cover.
             var box = layer.Elements(O + "BoundingBox").FirstOrDefault(b => ((string)b.Attribute("crs") ?? "").Trim() == schema.Srs) ?? set.Element(O + "BoundingBox");
